@@ -4,13 +4,13 @@ Option Explicit On
 Imports DalmeRix2013
 Imports DalmeRix.DateTime_Library
 Imports DalmeRix.Printing_Library
-Imports DalmeRix.Softex_Library_Variables_and_Routines
+Imports DalmeRix.Zallevex_Library_Variables_and_Routines
 Imports DalmeRix.SQLConfiguration
 Imports DalmeRix.MSExcel_Library
 Public Class FingerPrintMachineSharedData
     Private SharedData As MachineSharedData = New MachineSharedData
     Private isConnected As Boolean = False
-    Private xCZKEM As New zkemkeeper.CZKEM
+    Private Shared xCZKEM As New zkemkeeper.CZKEM
     Private MachineNumber As Integer
     Private newrecords As New List(Of DataRow)
     Public Enum EnumCommPasswords
@@ -105,7 +105,7 @@ Public Class FingerPrintMachineSharedData
             Else
                 ' This message is only logged. The caller gets the SDK error code, or "No Data
                 ' Returns From Machine" when the code is 0.
-                Throw New DalmeRix.SoftexException("Machine is Not Connected!")
+                Throw New DalmeRix.ZallevexException("Machine is Not Connected!")
             End If
         Catch ex As Exception
             LogError(ex.ToString & ": :@fingerPrintMachineSharedData.getAttendanceLog")

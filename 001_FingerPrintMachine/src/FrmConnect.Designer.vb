@@ -34,7 +34,7 @@ Partial Class FrmConnect
         Me.LnkLblAdd = New System.Windows.Forms.LinkLabel()
         Me.LnkLblClear = New System.Windows.Forms.LinkLabel()
         Me.ChckNoCommPass = New System.Windows.Forms.CheckBox()
-        Me.txtIPAddress = New DalmeRix.SoftexCTLS2.ComboX2()
+        Me.txtIPAddress = New DalmeRix.ZallevexCTLS2.ComboX2()
         CType(Me.bPoxLogo, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -186,7 +186,7 @@ Partial Class FrmConnect
     Friend WithEvents bPoxLogo As System.Windows.Forms.PictureBox
     Friend WithEvents lblCommPassword As System.Windows.Forms.Label
     Friend WithEvents txtCommPassword As System.Windows.Forms.TextBox
-    Friend WithEvents txtIPAddress As DalmeRix.SoftexCTLS2.ComboX2
+    Friend WithEvents txtIPAddress As DalmeRix.ZallevexCTLS2.ComboX2
     Friend WithEvents LnkLblAdd As System.Windows.Forms.LinkLabel
     Friend WithEvents LnkLblClear As System.Windows.Forms.LinkLabel
     Friend WithEvents ChckNoCommPass As System.Windows.Forms.CheckBox

@@ -1,7 +1,7 @@
 Option Compare Text
 Imports DalmeRix
 Imports DalmeRix.Softex_Language
-Imports DalmeRix.Softex_Library_Variables_and_Routines
+Imports DalmeRix.Zallevex_Library_Variables_and_Routines
 Imports DalmeRix.SoftexUI
 Imports DalmeRix.Softex_Language.Language
 Imports System.IO

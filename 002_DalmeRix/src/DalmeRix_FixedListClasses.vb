@@ -25,10 +25,10 @@ Public Class FixedLists
     ''' </summary>
     Protected Sub AddItem(ByVal EngName As String, ByVal ArabName As String, ByVal Codex As Integer)
         Select Case Lang
-            Case LngEnum.ARB
+            Case Languages.Arabic
                 Values.Add(New ListItem(ArabName, CStr(Codex)))
 
-            Case LngEnum.ENG
+            Case Languages.English
                 Values.Add(New ListItem(EngName, CStr(Codex)))
         End Select
 
@@ -124,30 +124,30 @@ Public Class LogicalException : Inherits Exception
 
     Public Sub ShowUnableToDeleteErr()
         Select Case Lang
-            Case LngEnum.ENG
+            Case Languages.English
                 MsgBox("Unable to delete Account with Transactions saved on it . . . ", MsgBoxStyle.Critical, "Error")
 
-            Case LngEnum.ARB
+            Case Languages.Arabic
                 MsgBox("لا يمكن حذف بند تمت عليه حركه . . . ", MsgBoxStyle.Critical + MsgRTL, "تنبيه")
         End Select
     End Sub
 
     Public Sub ShowUniqueNameErr()
         Select Case Lang
-            Case LngEnum.ENG
+            Case Languages.English
                 MsgBox("Please select a Unique name . . .", MsgBoxStyle.Critical, "Error")
 
-            Case LngEnum.ARB
+            Case Languages.Arabic
                 MsgBox("رجاء إختيار إسم مميز . . . ", MsgBoxStyle.Critical + MsgRTL, "تنبيه")
         End Select
 
     End Sub
     Public Sub ShowUniqueCodeErr()
         Select Case Lang
-            Case LngEnum.ENG
+            Case Languages.English
                 MsgBox("Please select a Unique Code . . .", MsgBoxStyle.Critical, "Error")
 
-            Case LngEnum.ARB
+            Case Languages.Arabic
                 MsgBox("رجاء إختيار كود / رقم مميز منعا للتكرار . . . ", MsgBoxStyle.Critical + MsgRTL, "تنبيه")
         End Select
     End Sub

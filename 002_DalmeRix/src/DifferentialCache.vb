@@ -315,7 +315,7 @@ Public Class DifferentialCache
         Dim index As Integer
         For Each drowDelete As DataRow In DeletedTbl.Rows
             index = GetIndexOfSerialInDV(drowDelete("serial"), DV)
-            If index > 0 Then DV(index).Delete()
+            If index >= 0 AndAlso DV(index)("serial") = drowDelete("serial") Then DV(index).Delete()
         Next
 
     End Sub
@@ -363,7 +363,7 @@ Public Class DifferentialCache
             Else
                 ' A serial that is not found is treated as a new row and appended.
                 index = GetIndexOfSerialInDV(CInt(drow("serial")), DV)
-                If index > 0 Then
+                If index >= 0 AndAlso DV(index)("serial") = drow("serial") Then
                     For Each dc As DataColumn In UpdatedTbl.Columns
                         DV(index)(dc.ColumnName) = drow(dc.ColumnName)
                     Next

@@ -33,7 +33,7 @@ Public Class FrmChangeFont
         Try
             ' The Font constructor rejects a size of zero or less. That error is logged and the
             ' grid keeps its old font.
-            Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, Drawing.GraphicsUnit.Point)
+            Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, System.Drawing.GraphicsUnit.Point)
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
@@ -46,7 +46,7 @@ Public Class FrmChangeFont
         Me.Cursor = Cursors.WaitCursor
         Me.txtfont.Text = Me.txtfont.Value + 1
         Try
-            Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, Drawing.GraphicsUnit.Point)
+            Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, System.Drawing.GraphicsUnit.Point)
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
@@ -59,7 +59,7 @@ Public Class FrmChangeFont
             ' Typed sizes are applied only when Enter is pressed.
             Case Keys.Enter
                 Try
-                    Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, Drawing.GraphicsUnit.Point)
+                    Grid.Font = New Font(Grid.Font.FontFamily, Me.txtfont.Value, System.Drawing.GraphicsUnit.Point)
                 Catch ex As Exception
                     LogError(ex.ToString)
                 End Try

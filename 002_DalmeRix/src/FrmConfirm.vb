@@ -47,9 +47,9 @@ Public Class FrmConfirm
         BtnNo.Image = My.Resources.SmallDelete
 
         Select Case Lang
-            Case LngEnum.ARB
+            Case Languages.Arabic
                 lblmsg.RightToLeft = Windows.Forms.RightToLeft.Yes
-            Case LngEnum.ENG
+            Case Languages.English
                 Dim Newfont As New Font("verdana", 9, FontStyle.Regular)
                 lblmsg.Font = Newfont
                 lblmsg.RightToLeft = RightToLeft.No

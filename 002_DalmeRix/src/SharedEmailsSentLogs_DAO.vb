@@ -385,7 +385,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
             Dim SortQueriesExist = True
             If Not IsNothing(SortColumns) Then
                 If SortColumns.Count > 0 Then
-                    SQLStr.Append(GetSortQuery(SortColumns, RandomResults))
+                    SQLStr.Append(GetSortQuery(SortColumns, RandomResults).Substring(" order by ".Length))
                 Else
                     SortQueriesExist = False
                 End If

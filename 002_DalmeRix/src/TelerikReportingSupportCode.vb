@@ -138,6 +138,9 @@ Module TelerikReportingSupportCode
             Case UnitType.Pixel
                 u = New Unit(Measure.Value * 0.026458333, UnitType.Cm)
                 Return u
+            Case UnitType.Point
+                u = New Unit(Measure.Value * 0.035277778, UnitType.Cm)
+                Return u
         End Select
     End Function
 

@@ -355,17 +355,17 @@ Public Class ZallevexGrid
                 Next
 
                 Select Case Lang
-                    Case Ara
+                    Case Languages.Arabic
                         Msg("لم يتم العثور على المقطع المطلوب", "", Nothing, False)
-                    Case Eng
+                    Case Languages.English
                         Msg("Text not Found!!", "", Nothing, False)
                 End Select
             End With
         Catch ex As Exception
             Select Case Lang
-                Case Ara
+                Case Languages.Arabic
                     Msg("البحث غير متاح", "", Nothing, False)
-                Case Eng
+                Case Languages.English
                     Msg("Unable to initiate search", "", Nothing, False)
             End Select
         End Try
@@ -403,16 +403,16 @@ Public Class ZallevexGrid
             Next
 
             Select Case Lang
-                Case Ara
+                Case Languages.Arabic
                     Msg("لم يتم العثور على المقطع المطلوب", "", Nothing, False)
-                Case Eng
+                Case Languages.English
                     Msg("Text not Found!!", "", Nothing, False)
             End Select
         Catch ex As Exception
             Select Case Lang
-                Case Ara
+                Case Languages.Arabic
                     Msg("البحث غير متاح", "", Nothing, False)
-                Case Eng
+                Case Languages.English
                     Msg("Unable to initiate search", "", Nothing, False)
             End Select
         End Try
@@ -453,17 +453,17 @@ Public Class ZallevexGrid
 
             If ShowNotFoundMsg Then
                 Select Case Lang
-                    Case Ara
+                    Case Languages.Arabic
                         Msg("لم يتم العثور على المقطع المطلوب", "", Nothing, False)
-                    Case Eng
+                    Case Languages.English
                         Msg("Text not Found!!", "", Nothing, False)
                 End Select
             End If
         Catch ex As Exception
             Select Case Lang
-                Case Ara
+                Case Languages.Arabic
                     Msg("البحث غير متاح", "", Nothing, False)
-                Case Eng
+                Case Languages.English
                     Msg("Unable to initiate search", "", Nothing, False)
             End Select
         End Try

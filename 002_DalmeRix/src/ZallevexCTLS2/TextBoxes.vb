@@ -31,7 +31,7 @@ Public Class LongX
         Me.MaxLength = 10
         Font = New Font("tahoma", 8, FontStyle.Bold)
         Me.Text = "0"
-        If Lang = Ara Then
+        If Lang = Languages.Arabic Then
             RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Else
             RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -65,7 +65,7 @@ Public Class LongX
         End If
     End Sub
     Protected Overrides Sub OnCreateControl()
-        If Lang = Ara Then
+        If Lang = Languages.Arabic Then
             RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Else
             RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -147,7 +147,7 @@ Public Class DecimalX
         Me.MaxLength = 18
         Font = New Font("tahoma", 8, FontStyle.Bold)
         Me.Text = "0.00"
-        If Lang = Ara Then
+        If Lang = Languages.Arabic Then
             RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Else
             RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -202,7 +202,7 @@ Public Class DecimalX
         End If
     End Sub
     Protected Overrides Sub OnCreateControl()
-        If Lang = Ara Then
+        If Lang = Languages.Arabic Then
             RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Else
             RightToLeft = System.Windows.Forms.RightToLeft.No
