@@ -5,7 +5,9 @@ cd "$(dirname "$0")"
 dotnet build FingerPrint.slnx -v q -nologo || exit 1
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 out=$(mktemp)
-(cd tests/bin/Debug/net48 && MONO_IOMAP=all xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" Tests.dll -noshadow "$@") | tee "$out"
+# The runner sits beside the tests, so that Application.StartupPath is the tests' own folder.
+cp "$packages"/xunit.runner.console/2.9.3/tools/net48/xunit.* tests/bin/Debug/net48/
+(cd tests/bin/Debug/net48 && MONO_IOMAP=all xvfb-run -a mono xunit.console.exe Tests.dll -noshadow -parallel none "$@") | tee "$out"
 rc=$?
 line=$(grep -E "Total: [0-9]+" "$out" | tail -1)
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")

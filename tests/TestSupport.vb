@@ -11,7 +11,9 @@ Public Module TestSupport
                                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                    If f.Visible AndAlso Not seen.Contains(f) AndAlso pending.Count > 0 Then
                                        seen.Add(f)
-                                       pending.Dequeue()(f)
+                                       ' Run the answer after this tick, so that a window it opens can be answered too.
+                                       Dim answer = pending.Dequeue()
+                                       f.BeginInvoke(Sub() answer(f))
                                    End If
                                Next
                            End Sub

@@ -105,13 +105,26 @@ Public Class DalmeRix_AddBase
         If Lang = Languages.Arabic Then
             btnsave.Text = "موافق" : btncancel.Text = "إلغاء"
         End If
-        ' Keeps the two buttons centred on the bottom panel whatever width the caller gives.
-        Dim x As Integer = (BottomPanel.ClientSize.Width - btnsave.Width - btncancel.Width - 20) \ 2
+    End Sub
+
+    ''' <summary>
+    ''' After the derived forms' Load handlers have hidden what they hide, the buttons still shown
+    ''' are centred on the bottom panel (Save on the right in Arabic).
+    ''' </summary>
+    Private Sub DalmeRix_AddBase_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Dim Btns As New List(Of Button)
         If Lang = Languages.Arabic Then
-            btncancel.Left = x : btnsave.Left = x + btncancel.Width + 20
+            Btns.Add(btncancel) : Btns.Add(btnsave)
         Else
-            btnsave.Left = x : btncancel.Left = x + btnsave.Width + 20
+            Btns.Add(btnsave) : Btns.Add(btncancel)
         End If
+        Btns.RemoveAll(Function(b) Not b.Visible)
+        If Btns.Count = 0 Then Return
+        Dim W As Integer = Math.Min(100, (BottomPanel.ClientSize.Width - 10 * (Btns.Count + 1)) \ Btns.Count)
+        Dim x As Integer = (BottomPanel.ClientSize.Width - Btns.Count * W - (Btns.Count - 1) * 20) \ 2
+        For Each b In Btns
+            b.Width = W : b.Left = x : x += W + 20
+        Next
     End Sub
 
     Private Sub DalmeRix_AddBase_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged

@@ -51,6 +51,8 @@ Public Class DifferentialCache
     Public Sub New(ByVal _TableName As String, ByVal _ConnectionString As String, ByVal _ParallelDBName As String)
         Me.New(_TableName, _ConnectionString)
         OverrideDBName = _ParallelDBName
+        ' The key was read above from the plain keys file; this database's own keys file holds it.
+        LastKey = If(File.Exists(KeysFile), xmlSettings.ReadXML(KeysFile, KeyName), "")
     End Sub
 
     Public Sub New(ByVal TableName As String, ByVal ConnectionString As String)

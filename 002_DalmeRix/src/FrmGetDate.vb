@@ -171,8 +171,8 @@ Public Class FrmGetDate
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCancel.Click
         Zallevex_Library_Variables_and_Routines.IfCancel = True
         Zallevex_Library_Variables_and_Routines.DateStr = ""
-        ' The form is hidden, not closed, so the caller can still read it after the call returns.
-        Me.Hide()
+        ' The modal form is closed, not disposed, so the caller can still read it after the call returns.
+        Me.Close()
     End Sub
 
     Private Sub btnallData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnallData.Click
@@ -193,7 +193,7 @@ Public Class FrmGetDate
                 Zallevex_Library_Variables_and_Routines.DateStr = " All Data "
         End Select
 
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub BtnConfirm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnConfirm.Click
@@ -221,7 +221,7 @@ Public Class FrmGetDate
             Zallevex_Library_Variables_and_Routines.LastEndx = Zallevex_Library_Variables_and_Routines.getdatex(Me.txtto.Value)
         End If
 
-        Me.Hide()
+        Me.Close()
     End Sub
 
 

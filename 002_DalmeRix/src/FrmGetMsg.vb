@@ -29,7 +29,7 @@ Public Class FrmGetMsg
         '
         'txt1
         '
-        Me.txt1.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right Or System.Windows.Forms.AnchorStyles.Bottom, System.Windows.Forms.AnchorStyles)
+        Me.txt1.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.txt1.Font = New System.Drawing.Font("Tahoma", 9.75!)
         Me.txt1.Location = New System.Drawing.Point(10, 62)
         Me.txt1.Name = "txt1"

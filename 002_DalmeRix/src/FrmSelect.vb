@@ -192,9 +192,9 @@ Public Class FrmSelect
                 Startx = GetCodex(RadList1, 0)
                 UserStr = RadList1.SelectedItem.Text
             End If
-            ' The form is hidden, not closed, so the caller can still read the selection
+            ' The modal form is closed, not disposed, so the caller can still read the selection
             ' afterwards.
-            Me.Hide()
+            Me.Close()
         End If
     End Sub
     Private Sub muselectall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles muselectall.Click

@@ -148,6 +148,8 @@ Public Class FrmTReportSetup
 
         ' Reloading the standard format first keeps font size steps from adding up on every save.
         Viewer.RefreshReport(True, CInt(TxtEmptyRows.Value))
+        ' The reload skips its own refresh when a show/hide prefix is set, so the view is refreshed here.
+        Viewer.RepViewer1.RefreshReport()
         Me.DialogResult = DialogResult.OK
     End Sub
 

@@ -443,9 +443,9 @@ Public Class FrmTelerikReportViewer
                 Case Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Equal
                     Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.Equal, fil.Value1)
                 Case Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.GreaterThan
-                    Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.GreaterThan, fil.Value1)
+                    Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.GreaterOrEqual, fil.Value1)
                 Case Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.LessThan
-                    Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.LessThan, fil.Value1)
+                    Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.LessOrEqual, fil.Value1)
                 Case Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Not_Equal
                     Repobj.Filters.Add(fil.ColName, Telerik.Reporting.Data.FilterOperator.NotEqual, fil.Value1)
                 Case Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.StartsWith

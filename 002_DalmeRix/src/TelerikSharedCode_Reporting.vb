@@ -80,8 +80,8 @@ Public Module TelerikSharedCode_Reporting
     End Sub
 
     ''' <summary>
-    ''' Exceptions reach the caller. The copy path is the whole path lowercased with ".pdf" replaced
-    ''' by "_.pdf", for example "C:\Out\Sales.pdf" becomes "c:\out\sales_.pdf". File.Copy throws if
+    ''' Exceptions reach the caller. The copy path is the path with ".pdf" (in any case) replaced
+    ''' by "_.pdf", for example "C:\Out\Sales.PDF" becomes "C:\Out\Sales_.pdf". File.Copy throws if
     ''' that copy already exists.
     ''' </summary>
     Public Sub SecureExported_PDF_File_Without_ExceptionHandling(ByVal _FilePath As String)
@@ -89,7 +89,7 @@ Public Module TelerikSharedCode_Reporting
         Dim FilePath_CopyFile As String
         Dim FilePath As String = _FilePath
 
-        FilePath_CopyFile = FilePath.ToLower.Replace(".pdf", "_.pdf")
+        FilePath_CopyFile = System.Text.RegularExpressions.Regex.Replace(FilePath, "\.pdf", "_.pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         File.Copy(FilePath, FilePath_CopyFile)
         Application.DoEvents()
         System.IO.File.Delete(FilePath)

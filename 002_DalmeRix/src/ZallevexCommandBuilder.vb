@@ -24,7 +24,7 @@ Public Class ZallevexCommandBuilder
             .PrimaryKey = New DataColumn() {TblData.Columns(PrimaryColumnName)}
             With TblData.Columns(PrimaryColumnName)
                 .AutoIncrement = True
-                .AutoIncrementSeed = -1
+                .AutoIncrementSeed = NewRowDefualtValue
                 .AutoIncrementStep = -1
             End With
         End With

@@ -170,8 +170,14 @@ Namespace Telerik.WinControls.UI
 
         ''' <summary>Widens or narrows the column to fit its header and cells.</summary>
         Public Sub BestFit()
-            If Col.DataGridView Is Nothing Then Return
-            Col.Width = Col.GetPreferredWidth(DataGridViewAutoSizeColumnMode.AllCells, True)
+            Dim g As DataGridView = Col.DataGridView
+            If g Is Nothing Then Return
+            ' Measured here: Mono's GetPreferredWidth does not measure the cells.
+            Dim w As Integer = TextRenderer.MeasureText(If(Col.HeaderText, ""), g.Font).Width
+            For Each r As DataGridViewRow In g.Rows
+                w = Math.Max(w, TextRenderer.MeasureText(Convert.ToString(r.Cells(Col.Index).FormattedValue), g.Font).Width)
+            Next
+            Col.Width = w + 8
         End Sub
 
         Public Overrides Function ToString() As String
@@ -382,6 +388,8 @@ Namespace Telerik.WinControls.UI
                     If IsCurrent Then Grid.CurrentCell = Nothing
                     Return
                 End If
+                ' Already current: nothing moves (an edit being committed stays undisturbed).
+                If IsCurrent Then Return
                 For Each c As GridViewColumn In Grid.Columns
                     If c.IsVisible Then
                         Grid.CurrentCell = DgvRow.Cells(c.Col.Index)
