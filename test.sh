@@ -2,7 +2,7 @@
 # Builds every project of the solution and runs all tests under Mono; ends with "N passed, N failed".
 set -o pipefail
 cd "$(dirname "$0")"
-dotnet build FingerPrint.slnx -v q -nologo || exit 1
+dotnet build FingerPrint.slnx -v q -nologo -clp:ErrorsOnly || exit 1
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 out=$(mktemp)
 # The runner sits beside the tests, so that Application.StartupPath is the tests' own folder.
