@@ -134,16 +134,22 @@ Public Class ExcelGridTests
 
     ' ---------------------------------------------------------------- Excel export
 
+    ' Loads the file as SpreadsheetML and reads its cells back.
     Private Shared Function DataCells(path_ As String) As String
-        Return String.Join("|", Regex.Matches(File.ReadAllText(path_), "<(?:ss:)?Data ss:Type=""\w+"">([^<]*)</").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+        Dim doc As New Xml.XmlDocument
+        doc.Load(path_)
+        Dim ns As New Xml.XmlNamespaceManager(doc.NameTable)
+        ns.AddNamespace("ss", "urn:schemas-microsoft-com:office:spreadsheet")
+        Return String.Join("|", doc.SelectNodes("//ss:Data", ns).Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
     End Function
 
     <Fact>
     Public Sub ExportsTableAndGridToSpreadsheetML()
         Dim t = Items()
+        t.Rows(0)("name") = "Salt & Pepper <large>"
         Dim xml = Path.Combine(Dir, "table.xml")
         Assert.True(ExportToExcel(t, xml))
-        Assert.Equal("serial|name|amount|3|Cherry|3.5|1|Apple|1.25|2|Banana|2", DataCells(xml))
+        Assert.Equal("serial|name|amount|3|Salt & Pepper <large>|3.5|1|Apple|1.25|2|Banana|2", DataCells(xml))
         Assert.Equal(4, Regex.Matches(File.ReadAllText(xml), "<ss:Row").Count)
 
         ' From a grid: visible columns only, as shown, right-to-left for Arabic.
@@ -153,7 +159,7 @@ Public Class ExcelGridTests
         g.Columns("amount").Visible = False
         Dim gx = Path.Combine(Dir, "grid.xml")
         Assert.True(ExportToExcel(g, gx, Languages.Arabic))
-        Assert.Equal("serial|name|3|Cherry|1|Apple|2|Banana", DataCells(gx))
+        Assert.Equal("serial|name|3|Salt & Pepper <large>|1|Apple|2|Banana", DataCells(gx))
         Assert.Contains("ss:RightToLeft=""1""", File.ReadAllText(gx))
 
         Assert.False(ExportToExcel(t, Path.Combine(Dir, "no", "such", "dir.xml")))

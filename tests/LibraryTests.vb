@@ -342,17 +342,6 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
-    Public Sub LongX_And_DecimalX_GiveTheirValues()
-        Dim n As New LongX With {.Text = "42"}
-        Assert.Equal(42L, n.Value)
-        Dim d As New DecimalX With {.Text = "1.239"}
-        Assert.Equal(1.239D, d.Value)
-        Assert.Equal("1.24", d.Text)
-        d.Precesion = 0
-        Assert.Equal("1", d.Text)
-    End Sub
-
-    <Fact>
     Public Sub ZallevexGrid_ColumnStyles()
         Dim g As New ZallevexGrid
         g.NewStyle("t")
@@ -417,6 +406,7 @@ Public Class LibraryTests
         Assert.Equal(" from : 1/5/2024 to : 1/9/2024", GetCustomDateStr(Languages.English))
         Dim m As New Monthes
         Assert.Equal(12, m.GetCodex("December"))
+        Assert.Equal(2, m.GetCodex("February"))
         Assert.Equal("March", m.GetName(3))
         Assert.Equal(12, m.ExposeData.Rows.Count)
     End Sub
@@ -471,6 +461,7 @@ Public Class LibraryTests
         Assert.Equal(New Byte() {1, 2, 3, 4}, GetBytesArrayFromFile(src))
         Dim mem = GetMemStreamFromFile(src)
         Assert.Equal(0L, mem.Position)
+        File.WriteAllBytes(Path.Combine(dir, "b.bin"), {7, 7, 7, 7, 7, 7})
         WriteMemoryStreamToFile(mem, Path.Combine(dir, "b.bin"))
         Assert.Equal(New Byte() {1, 2, 3, 4}, File.ReadAllBytes(Path.Combine(dir, "b.bin")))
         Assert.True(SaveSQLImageTypeToFile({9, 9}, Path.Combine(dir, "c.bin")))
@@ -479,7 +470,7 @@ Public Class LibraryTests
         Assert.Equal("a b-cxx", GetValidFileName_TobeSavedOnDesk("a/b|c*x"))
 
         Assert.Equal("cba", InverseStr("abc"))
-        Assert.Equal("Hi" & Environment.NewLine & "there & you", StripText_From_HTML("<p>Hi<br/>there &amp; you</p>"))
+        Assert.Equal("Hi" & Environment.NewLine & "there & you", StripText_From_HTML("<p>Hi<br/>there &amp;&nbsp;you</p>"))
         Assert.Equal("a@b.com", ExtractEmailFromZallevexTag("a@b.com|Ali"))
         Assert.Equal({"ab%c", "ab%"}, {GetSearchBattern("ab*c"), GetSearchBattern("ab")})
         Assert.Contains(Environment.NewLine & "  <b>1</b>", XML_Shared_Code.FormatXML("<a><b>1</b></a>", 2))
@@ -506,19 +497,8 @@ Public Class LibraryTests
         Assert.False(ok)
         Assert.Equal("", DateStr)
 
-        ' With items listed, saving without one keeps the window open; then Cancel.
-        Dim stillOpen As Boolean
-        ok = True
-        Answering(Sub() ok = GetDatesAndItemfromUser(Items("Alpha"), "", False, "", 0, 99),
-                  Sub(f)
-                      Press(f, "btnsave")
-                      stillOpen = f.Visible
-                      Press(f, "btncancel")
-                  End Sub)
-        Assert.True(stillOpen)
-        Assert.False(ok)
-
         ' FrmSelect: nothing selected, Save does nothing; several selected give "0,a,b".
+        Dim stillOpen As Boolean
         ok = True
         Answering(Sub() ok = GetUserSelection(Items("Alpha", "Beta")), Sub(f)
                     Press(f, "btnsave")
@@ -576,9 +556,11 @@ Public Class LibraryTests
         Dim d As New DecimalX With {.MaxValue = 5D, .Text = "7.5"}
         Assert.Equal(5D, d.Value)
         Assert.Equal("5.00", d.Text)
+        d.Precesion = 0
+        Assert.Equal("5", d.Text)
         d.Text = "x"
         d.Validate()
-        Assert.Equal("0.00", d.Text)
+        Assert.Equal("0", d.Text)
     End Sub
 
     <Fact>

@@ -402,6 +402,28 @@ Public Class ReportTests
         Assert.Equal(cases.Select(Function(c) c.Item6), onReport)
     End Sub
 
+    ''' <summary>Dates typed in the user's culture (here day/month) filter a Date column.</summary>
+    <Fact>
+    Public Sub DateFilter_ReadsTheUsersDates()
+        Dim old = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Dim t As New DataTable
+            t.Columns.Add("received", GetType(Date))
+            t.Rows.Add(#2/15/2025#) : t.Rows.Add(#3/1/2025#) : t.Rows.Add(#3/10/2025#)
+            Dim fs As New Shared_Dynamic_Filters_Code_Structure.MainFilterStructure
+            fs.AddFilter("received", "Received", Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.GreaterThan, "01/03/2025", "", GetType(Date))
+            t.DefaultView.RowFilter = fs.GetRowFilterStr
+            Assert.Equal(2, t.DefaultView.Count)
+            fs.ClearAll()
+            fs.AddFilter("received", "Received", Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Between, "15/02/2025", "01/03/2025", GetType(Date))
+            t.DefaultView.RowFilter = fs.GetRowFilterStr
+            Assert.Equal({#2/15/2025#, #3/1/2025#}, t.DefaultView.Cast(Of DataRowView).Select(Function(r) CDate(r("received"))))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = old
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ChartBuilder_BarLinePie_OfTheRows()
         Using f As New FrmTelerikDynamicChart("Sales", Data().DefaultView, Sorts())

@@ -93,7 +93,7 @@ Public Class Monthes : Inherits FixedLists
     Protected Overrides Sub BuildList()
 
         AddItem("January", "يناير", 1)
-        AddItem("Febrauary", "فبراير", 2)
+        AddItem("February", "فبراير", 2)
         AddItem("March", "مارس", 3)
         AddItem("April", "أبريل", 4)
         AddItem("May", "مايو", 5)

@@ -80,12 +80,6 @@ Public Class FrmSelectDateandItem
     End Sub
 
     Public Overrides Sub SaveData()
-        If txtitem.SelectedIndex = -1 AndAlso txtitem.Items.Count > 0 Then
-            err1.SetError(txtitem, If(Lang = Languages.English, "Please select an item", "رجاء إختيار البيان"))
-            txtitem.Focus()
-            Return
-        End If
-        err1.SetError(txtitem, "")
         Startx = getdatex(txtfrom.Value)
         Endx = getdatex(txtto.Value)
         Sdate = txtfrom.Value.Date

@@ -42,10 +42,6 @@ Public Class FrmSelectDayofTheWeek
         List1.LockOnKey(CInt(Today.DayOfWeek))
     End Sub
 
-    Private Sub List1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List1.DoubleClick
-        SaveData()
-    End Sub
-
     Public Overrides Sub SaveData()
         If List1.SelectedIndex = -1 Then Return
         Startx = List1.GetCodex

@@ -850,8 +850,8 @@ Public Class FrmTelerikReportViewer
                         Case CInt(EnumCustomPrintingModes.Last_Custom_Setup)
                             With CType(Me.RepViewer1.Report, Telerik.Reporting.Report).PageSettings
                                 ' Values come from the last custom setup saved for this report
-                                ' under the keys w, h, left, right, top and bottom. Height and
-                                ' margins are read as centimeters.
+                                ' under the keys w, h, left, right, top and bottom, all read as
+                                ' centimeters.
                                 .PaperSize = New Telerik.Reporting.Drawing.SizeU(New Telerik.Reporting.Drawing.Unit(CDbl(PrintSettings.GetKeyValue(CType(Me.RepViewer1.Report, Telerik.Reporting.Report), "w")), Telerik.Reporting.Drawing.UnitType.Cm), New Telerik.Reporting.Drawing.Unit(CDbl(PrintSettings.GetKeyValue(CType(Me.RepViewer1.Report, Telerik.Reporting.Report), "h")), Telerik.Reporting.Drawing.UnitType.Cm))
                                 With .Margins
                                     .Left = New Telerik.Reporting.Drawing.Unit(CDbl(PrintSettings.GetKeyValue(CType(Me.RepViewer1.Report, Telerik.Reporting.Report), "left")), Telerik.Reporting.Drawing.UnitType.Cm)

@@ -59,11 +59,18 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                     ' element.
                     If Rw IsNot Filters(0) Then .Append(" and ")
                     additional = ""
-                    ' Only String columns get single quotes, so "name='abc'" but "serial=5". Other
-                    ' types are written bare. DataType must not be Nothing.
+                    ' String columns get single quotes, so "name='abc'" but "serial=5". Date values,
+                    ' typed in the user's culture, are written as #yyyy-MM-dd HH:mm:ss#, which the
+                    ' expression parser reads in any culture. Other types are written bare.
+                    ' DataType must not be Nothing.
+                    Dim Value1 As String = Rw.Value1, Value2 As String = Rw.Value2
                     Select Case Rw.DataType.ToString
                         Case GetType(String).ToString
                             additional = "'"
+                        Case GetType(Date).ToString
+                            additional = "#"
+                            Value1 = CDate(Value1).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+                            If Value2.Length > 0 Then Value2 = CDate(Value2).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
                     End Select
 
                     .Append(Rw.ColName)
@@ -71,18 +78,18 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                         Case EnumFilterOperators.Between
                             ' Both ends are inclusive. For example, Value1 1 and Value2 5 on qty
                             ' give "qty>=1 and qty<=5".
-                            .Append(">=").Append(additional).Append(Rw.Value1).Append(additional)
-                            .Append(" and ").Append(Rw.ColName).Append("<=").Append(additional).Append(Rw.Value2).Append(additional)
+                            .Append(">=").Append(additional).Append(Value1).Append(additional)
+                            .Append(" and ").Append(Rw.ColName).Append("<=").Append(additional).Append(Value2).Append(additional)
                         Case EnumFilterOperators.Equal
-                            .Append("=").Append(additional).Append(Rw.Value1).Append(additional)
+                            .Append("=").Append(additional).Append(Value1).Append(additional)
                         Case EnumFilterOperators.GreaterThan
                             ' GreaterThan and LessThan emit >= and <=, which matches their "or
                             ' Equal" descriptions.
-                            .Append(">=").Append(additional).Append(Rw.Value1).Append(additional)
+                            .Append(">=").Append(additional).Append(Value1).Append(additional)
                         Case EnumFilterOperators.LessThan
-                            .Append("<=").Append(additional).Append(Rw.Value1).Append(additional)
+                            .Append("<=").Append(additional).Append(Value1).Append(additional)
                         Case EnumFilterOperators.Not_Equal
-                            .Append("<>").Append(additional).Append(Rw.Value1).Append(additional)
+                            .Append("<>").Append(additional).Append(Value1).Append(additional)
                         Case EnumFilterOperators.Contains
                             ' Contains and StartsWith always quote, whatever the DataType. Value1
                             ' is inserted as given, and EscapeSpecialCharacters produces text in

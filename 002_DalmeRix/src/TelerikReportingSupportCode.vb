@@ -118,8 +118,8 @@ Module TelerikReportingSupportCode
 
     ''' <summary>
     ''' Converts to centimetres, for example 2 inch = 5.08 cm, 15 mm = 1.5 cm, 6 pica ≈ 2.54 cm, and
-    ''' 96 px ≈ 2.54 cm (96 DPI). Other unit types match no case, so Unit's default value is
-    ''' returned.
+    ''' 96 px ≈ 2.54 cm (96 DPI), 72 pt ≈ 2.54 cm. Other unit types match no case, so Unit's
+    ''' default value is returned.
     ''' </summary>
     Public Function ConvertUnitToCentimeters(ByVal Measure As Unit) As Unit
         Dim u As Unit

@@ -240,7 +240,7 @@ Public Module Zallevex_Library_Variables_and_Routines
     End Function
 
     Public Sub WriteMemoryStreamToFile(ByVal Mem As MemoryStream, ByVal FileName As String)
-        Dim FS As FileStream = File.OpenWrite(FileName)
+        Dim FS As FileStream = File.Create(FileName)
         Mem.WriteTo(FS)
         FS.Close()
     End Sub
@@ -1325,7 +1325,7 @@ Public Module Zallevex_Library_Variables_and_Routines
     End Function
 
     Public Function StripText_From_HTML(ByVal HTML_ As String) As String
-        HTML_ = HTML_.Replace("&nbsp", " ").Replace("&nbsp;", " ")
+        HTML_ = HTML_.Replace("&nbsp;", " ").Replace("&nbsp", " ")
         HTML_ = HTML_.Replace("<br>", Environment.NewLine).Replace("<br/>", Environment.NewLine) _
                      .Replace("<br />", Environment.NewLine).Replace("&amp;", "&")
         Dim regex As New Regex("(<.*?>\s*)+", RegexOptions.Singleline)
@@ -1660,9 +1660,9 @@ Public Module Zallevex_Library_Variables_and_Routines
         Try
             Using sw As New System.IO.StreamWriter(FileNameStr, False)
                 'Starting Xml and Excell Workbook
-                sw.WriteLine("<?XML version=""1.0""?>")
+                sw.WriteLine("<?xml version=""1.0""?>")
                 sw.WriteLine("<?mso-application progid=""Excel.Sheet""?>")
-                sw.WriteLine("<ss:Workbook xmlns:ss=""urn:schemas-Microsoft-com:office:spreadsheet"">")
+                sw.WriteLine("<ss:Workbook xmlns:ss=""urn:schemas-microsoft-com:office:spreadsheet"">")
 
                 'Styles
                 sw.WriteLine("    <ss:Styles>")
@@ -1689,7 +1689,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                             Case "DataGridViewImageCell"
                             Case Else
                                 sw.WriteLine("                <ss:Cell>")
-                                sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", GridX.Columns(i).HeaderCell.Value))
+                                sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", System.Security.SecurityElement.Escape(CStr(GridX.Columns(i).HeaderCell.Value))))
                                 sw.WriteLine("                </ss:Cell>")
                         End Select
                     End If
@@ -1706,7 +1706,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                                 Case "DataGridViewImageCell"
                                 Case Else
                                     sw.WriteLine("                <ss:Cell>")
-                                    sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", GridX(j, i).FormattedValue.ToString))
+                                    sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", System.Security.SecurityElement.Escape(GridX(j, i).FormattedValue.ToString)))
                                     sw.WriteLine("                </ss:Cell>")
                             End Select
                         End If
@@ -1739,9 +1739,9 @@ Public Module Zallevex_Library_Variables_and_Routines
 
             Using sw As New StreamWriter(FileNameStr, False)
                 'Starting Xml and Excell Workbook
-                sw.WriteLine("<?XML version=""1.0""?>")
+                sw.WriteLine("<?xml version=""1.0""?>")
                 sw.WriteLine("<?mso-application progid=""Excel.Sheet""?>")
-                sw.WriteLine("<ss:Workbook xmlns:ss=""urn:schemas-Microsoft-com:office:spreadsheet"">")
+                sw.WriteLine("<ss:Workbook xmlns:ss=""urn:schemas-microsoft-com:office:spreadsheet"">")
 
                 'Styles
                 sw.WriteLine("    <ss:Styles>")
@@ -1763,7 +1763,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                 sw.WriteLine("            <ss:Row ss:StyleID=""1"">")
                 For i As Integer = 0 To Tablex.Columns.Count - 1
                     sw.WriteLine("                <ss:Cell>")
-                    sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", Tablex.Columns(i).ColumnName))
+                    sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", System.Security.SecurityElement.Escape(Tablex.Columns(i).ColumnName)))
                     sw.WriteLine("                </ss:Cell>")
                 Next
                 sw.WriteLine("            </ss:Row>")
@@ -1772,7 +1772,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                     sw.WriteLine(String.Format("            <ss:Row ss:Height =""{0}"">", ColHeight))
                     For j As Integer = 0 To Tablex.Columns.Count - 1
                         sw.WriteLine("                <ss:Cell>")
-                        sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", Tablex.Rows(i)(j)))
+                        sw.WriteLine(String.Format("                   <ss:Data ss:Type=""String"">{0}</ss:Data>", System.Security.SecurityElement.Escape(Tablex.Rows(i)(j).ToString)))
                         sw.WriteLine("                </ss:Cell>")
                     Next
                     sw.WriteLine("            </ss:Row>")

@@ -115,9 +115,6 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
-        Public Sub SuspendUpdate()
-        End Sub
-
         Public Sub ResumeUpdate()
             Invalidate()
         End Sub

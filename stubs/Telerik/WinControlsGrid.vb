@@ -333,8 +333,6 @@ Namespace Telerik.WinControls.UI
         Public Property ApplyToRow As Boolean
         Public Property CellForeColor As Color = Color.Empty
         Public Property CellBackColor As Color = Color.Empty
-        Public Property RowForeColor As Color = Color.Empty
-        Public Property RowBackColor As Color = Color.Empty
         Public Property Enabled As Boolean = True
 
         Public Sub New()
@@ -519,9 +517,6 @@ Namespace Telerik.WinControls.UI
         Public ReadOnly Property GroupDescriptors As New GroupDescriptorCollection
         Public Property AllowAddNewRow As Boolean = True
         Public Property AllowRowReorder As Boolean
-        Public Property EnableGrouping As Boolean = True
-        Public Property EnableFiltering As Boolean
-        Public Property ShowGroupPanel As Boolean = True
 
         Friend Sub New(ByVal grid As RadGridView)
             Me.Grid = grid
