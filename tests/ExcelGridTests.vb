@@ -134,13 +134,18 @@ Public Class ExcelGridTests
 
     ' ---------------------------------------------------------------- Excel export
 
-    ' Loads the file as SpreadsheetML and reads its cells back.
-    Private Shared Function DataCells(path_ As String) As String
+    ' Loads the file as XML and selects xpath, "ss" being the SpreadsheetML namespace.
+    Private Shared Function SelectSpreadsheet(path_ As String, xpath As String) As Xml.XmlNodeList
         Dim doc As New Xml.XmlDocument
         doc.Load(path_)
         Dim ns As New Xml.XmlNamespaceManager(doc.NameTable)
         ns.AddNamespace("ss", "urn:schemas-microsoft-com:office:spreadsheet")
-        Return String.Join("|", doc.SelectNodes("//ss:Data", ns).Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
+        Return doc.SelectNodes(xpath, ns)
+    End Function
+
+    ' The file's cells, read back as SpreadsheetML.
+    Private Shared Function DataCells(path_ As String) As String
+        Return String.Join("|", SelectSpreadsheet(path_, "//ss:Data").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText))
     End Function
 
     <Fact>
@@ -172,11 +177,7 @@ Public Class ExcelGridTests
         g.DataSource = Items()
         Dim xls = Path.Combine(Dir, "rad.xls")
         Assert.True(New RadGridToExcelExporter_Class().ExportRadGridToExcel(g, xls, "Price List"))
-        Dim doc As New Xml.XmlDocument
-        doc.Load(xls)
-        Dim ns As New Xml.XmlNamespaceManager(doc.NameTable)
-        ns.AddNamespace("ss", "urn:schemas-microsoft-com:office:spreadsheet")
-        Dim rows = doc.SelectNodes("//ss:Worksheet[1]/ss:Table/ss:Row", ns)
+        Dim rows = SelectSpreadsheet(xls, "//ss:Worksheet[1]/ss:Table/ss:Row")
         Assert.Equal(5, rows.Count)
         Assert.Equal("Price List", rows(0).InnerText)
         Assert.Equal("48", rows(0).Attributes("ss:Height").Value)

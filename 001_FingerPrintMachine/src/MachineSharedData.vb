@@ -59,7 +59,7 @@ Namespace Global.DalmeRix2013
             Dim TimeV As Date = Date.ParseExact(TimeStr, "H:m", Globalization.CultureInfo.InvariantCulture)
             Row.Item("DateX") = getdatex(DateV)
             Row.Item("DateX_Str") = DateV.ToString("dd/MM/yyyy")
-            Row.Item("TimeX") = FlatMinute(New Date(2000, 1, 1).Add(TimeV.TimeOfDay))
+            Row.Item("TimeX") = GetTimex(TimeV)
             Row.Item("TimeX_Str") = TimeV.ToString("hh:mm tt")
             Row.Item("Date_") = DateV.Add(TimeV.TimeOfDay)
             Row.Item("MachineNumber") = MachineNumber

@@ -98,7 +98,7 @@ Public Class DatabaseUtilities
             ' A time that does not parse against "Hmmss" leaves TimeX and TimeX_Str as DBNull
             ' rather than failing the whole import.
             If Date.TryParseExact(Row.Item("C_Time"), "Hmmss", Nothing, Globalization.DateTimeStyles.None, cTime) = True Then
-                Row.Item("TimeX") = FlatMinute(New Date(2000, 1, 1).Add(cTime.TimeOfDay))
+                Row.Item("TimeX") = GetTimex(cTime)
                 ' This is 12-hour time with the culture's AM/PM designator. Use TimeX for sorting
                 ' or arithmetic.
                 Row.Item("TimeX_Str") = cTime.ToString("hh:mm tt")

@@ -141,27 +141,10 @@ Namespace Telerik.WinControls
     End Class
 
     Public Class RadItemCollection : Inherits System.Collections.ObjectModel.Collection(Of RadItem)
-        Friend Event Changed As EventHandler
-
         Public Sub AddRange(ByVal items As RadItem())
             For Each i As RadItem In items
                 Add(i)
             Next
-        End Sub
-
-        Protected Overrides Sub InsertItem(ByVal index As Integer, ByVal item As RadItem)
-            MyBase.InsertItem(index, item)
-            RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub RemoveItem(ByVal index As Integer)
-            MyBase.RemoveItem(index)
-            RaiseEvent Changed(Me, EventArgs.Empty)
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
     End Class
 

@@ -28,29 +28,21 @@ Public Class ComboX2
     ''' The view must have "name" and "serial" columns, as for ListX2.
     ''' </summary>
     Public Sub LoadData(ByVal Dview As System.Data.DataView)
-        Try
-            Me.BeginUpdate()
-            Me.Items.Clear()
-            Me.Text = ""
-            For Each dbrow As DataRowView In Dview
-                AddItem(dbrow("name").ToString, dbrow("serial"))
-            Next
-            IsListLoaded = True
-        Catch ex As Exception
-            LogError(ex.ToString)
-        Finally
-            Me.EndUpdate()
-        End Try
+        FillItems(Dview, Nothing)
     End Sub
     ''' <summary>
     ''' A fixed first item (for example "all") goes before the rows of the view.
     ''' </summary>
     Public Sub LoadData(ByVal Dview As System.Data.DataView, ByVal FirstITemTxt As String, ByVal FirstItemCode As Integer)
+        FillItems(Dview, New ListItem(FirstITemTxt, FirstItemCode))
+    End Sub
+
+    Private Sub FillItems(ByVal Dview As System.Data.DataView, ByVal FirstItem As ListItem)
         Try
             Me.BeginUpdate()
             Me.Items.Clear()
             Me.Text = ""
-            AddItem(FirstITemTxt, FirstItemCode)
+            If Not IsNothing(FirstItem) Then Me.Items.Add(FirstItem)
             For Each dbrow As DataRowView In Dview
                 AddItem(dbrow("name").ToString, dbrow("serial"))
             Next
