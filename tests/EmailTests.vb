@@ -317,7 +317,7 @@ Public Class EmailTests
             it = dao.LoadItem(id)
             Assert.Equal({"g@example.com", "second", "set body"}, {it.Fromemail, it.Msgtitle, it.Msgbody})
             Assert.Equal(New Byte() {0, 1, 255}, it.Attachment)
-            Assert.Equal("second", dao.Msgtitle(0))   ' the getter reads the cached record
+            Assert.Equal("second", dao.Msgtitle(id))   ' the getter reads the cached record of that serial
 
             Dim tbl = dao.GetDataTable(New List(Of DAO.EnumColumns) From {DAO.EnumColumns.Serial, DAO.EnumColumns.Scode, DAO.EnumColumns.Msgtitle}, ByScode(9110)).Tables("d0")
             tbl.Rows(0)("Msgtitle") = "by table"
@@ -332,6 +332,7 @@ Public Class EmailTests
             Assert.Equal(0, dao.LoadItem(added).Serial)
 
             Dim a = Insert(dao, 9110, 2, "a"), b = Insert(dao, 9111, 3, "b")
+            Assert.Equal("a", dao.Msgtitle(a))   ' another row is cached; this one is loaded
             Assert.True(dao.DeleteSomeItems(New List(Of Integer) From {id, a}))
             Assert.True(dao.DeleteSomeItems(ByScode(9111)))
             Assert.Equal(DAO.EnumDeleteSharedEmailsSentLog.Success, dao.DeleteItem(b))

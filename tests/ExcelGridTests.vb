@@ -366,7 +366,31 @@ Public Class ExcelGridTests
                                              End Sub)
         Assert.Equal("FrmChangeFont", opened)
         Assert.Equal(size0 + 1, g2.Font.Size)
+
+        ' With the default menu on and the font menu off, the default menu's font item opens for this grid.
+        Dim g3 As New RightClickGrid With {.Width = 500, .Height = 300}
+        Shown(g3)
+        g3.DataSource = Items()
+        Call New RadGridViewEvents().AddEventsToGrid(g3, ShowDefaultContextMenu_:=True, ShowFontMenu_:=False)
+        Dim menu As RadContextMenu = Nothing
+        AddHandler g3.ContextMenuOpening, Sub(s, e)
+                                              menu = e.ContextMenu
+                                              e.Cancel = True
+                                          End Sub
+        g3.RightClick()
+        Dim size3 = g3.Font.Size
+        Answering(Sub() menu.Items(0).PerformClick(), Sub(f)
+                                                          Click(f, "+")
+                                                          f.Close()
+                                                      End Sub)
+        Assert.Equal(size3 + 1, g3.Font.Size)
     End Sub
+
+    Private Class RightClickGrid : Inherits RadGridView
+        Public Sub RightClick()
+            OnMouseUp(New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+        End Sub
+    End Class
 
     ' ---------------------------------------------------------------- Grid layout files
 
@@ -374,6 +398,8 @@ Public Class ExcelGridTests
     Public Sub GridStylerSavesAndRestoresColumnLayout()
         Const Code = 9041
         Dim file = Path.Combine(Application.StartupPath, "GridsSettings_" & Code & Code & ".xml")
+        Dim otherCode = Path.Combine(Application.StartupPath, "GridsSettings_90411" & "90411.xml")
+        Dim version2 = Path.Combine(Application.StartupPath, "GridsSettings_" & Code & "_2.xml")
         Try
             Dim d1 As New DataGridView With {.Name = "Data1", .AllowUserToAddRows = False}
             Shown(d1)
@@ -419,10 +445,17 @@ Public Class ExcelGridTests
             d3.DataSource = Items()
             Call New ZallevexGridStyler(d3, Code).LoadStyles()
             Assert.Equal(222, d3.Columns("name").Width)
+            ' Code 90411's file starts with the same digits and is not dropped.
+            IO.File.WriteAllText(otherCode, "<NewDataSet />")
             Dim nextVersion As New ZallevexGridStyler(d3, Code, 2)
             Assert.False(IO.File.Exists(file))
+            Assert.True(IO.File.Exists(otherCode))
+            ' Making another grid active keeps the version, and its saved file.
+            nextVersion.SaveStyles()
+            nextVersion.SetActiveGrid(d2)
+            Assert.True(IO.File.Exists(version2))
         Finally
-            IO.File.Delete(file)
+            Array.ForEach({file, otherCode, version2}, AddressOf IO.File.Delete)
         End Try
     End Sub
 
@@ -504,6 +537,25 @@ Public Class ExcelGridTests
             Assert.Equal("1Apple,2Banana,3Cherry,4Date2,5Fig", Names(Enc().GetDataTable()))
         Finally
             Array.ForEach(files.Concat(plain).ToArray(), AddressOf File.Delete)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DifferentialCacheDeletesFromACopyNotInSerialOrder()
+        Dim files = CacheFiles("GridDcLoose", "GridL")
+        Try
+            Dim dc As New DifferentialCache("GridDcLoose", Sql.ConnectionString(), "GridL")
+            Dim rows As New DataTable("GridDcLoose")
+            rows.Columns.Add("serial", GetType(Integer)) : rows.Columns.Add("name", GetType(String))
+            For s = 8 To 1 Step -1
+                rows.Rows.Add(s, "N" & s)
+            Next
+            dc.GetDataTable_Without_GetDataFromServer(rows, Nothing, "5")
+            Dim gone = rows.Clone()
+            gone.Rows.Add(7, "N7")
+            Assert.Equal("1N1,2N2,3N3,4N4,5N5,6N6,8N8", Names(dc.GetDataTable_Without_GetDataFromServer(rows.Clone(), gone, "6")))
+        Finally
+            Array.ForEach(files, AddressOf File.Delete)
         End Try
     End Sub
 

@@ -178,6 +178,17 @@ Public Class LibraryTests
     <Fact>
     Public Sub Get2No_ReturnsTheRange()
         Dim ok As Boolean, preset As String = ""
+        ' Save with text that is not a number keeps the dialog open; it is then cancelled.
+        Dim stillOpen As Boolean
+        Answering(Sub() ok = Get2No("Range"), Sub(f)
+                    C(Of LongX)(f, "txtfrom").Text = "abc"
+                    Press(f, "BtnSave")
+                    stillOpen = f.DialogResult = DialogResult.None
+                    Press(f, "BtnCancel")
+                End Sub)
+        Assert.True(stillOpen)
+        Assert.False(ok)
+
         Answering(Sub() ok = Get2No("Range", 3, 7), Sub(f)
                     preset = C(Of LongX)(f, "txtfrom").Text & "-" & C(Of LongX)(f, "txtto").Text
                     C(Of LongX)(f, "txtfrom").Text = "5"
@@ -363,6 +374,10 @@ Public Class LibraryTests
         Assert.Equal("Go", cols(5).NullText)
         Assert.True(g.RemoveColumn("memo"))
         Assert.Equal(5, cols.Count)
+        ' After a removal the next column is still the last one styled.
+        g.AddNewColumnStyle(New DataGridTextBoxColumn, "note", "Note", 60)
+        g.CenterLastColumn()
+        Assert.Equal(HorizontalAlignment.Center, cols(5).Alignment)
     End Sub
 
     <Fact>
@@ -409,6 +424,10 @@ Public Class LibraryTests
         Assert.Equal(2, m.GetCodex("February"))
         Assert.Equal("March", m.GetName(3))
         Assert.Equal(12, m.ExposeData.Rows.Count)
+        Dim counter As New GridStyleCounter
+        Assert.Equal(0, counter.Count)
+        Assert.Equal({0, 1, 2}, {counter.index, counter.index, counter.index})
+        Assert.Equal(3, counter.Count)
     End Sub
 
     <Fact>
@@ -528,6 +547,10 @@ Public Class LibraryTests
         l.LoadData(t.DefaultView, "serial > 0")
         Assert.Equal(2, l.Items.Count)
         Assert.Equal("serial = 1", t.DefaultView.RowFilter)
+        t.Rows.Add(DBNull.Value, 3)   ' a row that cannot be listed still leaves the filter as it was
+        l.LoadData(t.DefaultView, "serial > 0")
+        Assert.Equal("serial = 1", t.DefaultView.RowFilter)
+        t.Rows.RemoveAt(2)
         l.LockOnKey(2)
         l.LockOnKey(77)
         Assert.Equal(-1, l.SelectedIndex)
@@ -561,6 +584,18 @@ Public Class LibraryTests
         d.Text = "x"
         d.Validate()
         Assert.Equal("0", d.Text)
+
+        ' A minimum alone sets no maximum.
+        Assert.Equal(25L, New LongX With {.MinValue = 2, .Text = "25"}.Value)
+        Assert.Equal(7.5D, New DecimalX With {.MinValue = 1D, .Text = "7.5"}.Value)
+        ' A new number that shows as the same text is still the one kept.
+        Dim kept As New DecimalX With {.Text = "1.239"}
+        Assert.Equal(1.239D, kept.Value)
+        kept.Text = "1.241"
+        Assert.Equal(1.241D, kept.Value)
+        ' Numbers beyond the box's type read as 0.
+        Assert.Equal(0L, New LongX With {.Text = "1e20"}.Value)
+        Assert.Equal(0D, New DecimalX With {.Text = "1e30"}.Value)
     End Sub
 
     <Fact>
@@ -594,6 +629,9 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub Helpers_ErrorPathsGiveEmptyResults()
+        ' No password is built in: with no BackDoorPassword setting nothing passes.
+        Assert.False(VerifyBackDoor("Scorpion"))
+        Assert.False(VerifyBackDoor(""))
         Dim dir = NewFolder("errs")
         Dim missing = Path.Combine(dir, "none.xml")
         Assert.Equal("", ReadXML(missing, "Theme"))
@@ -647,9 +685,9 @@ Public Class LibrarySqlTests
         Assert.Equal("Gamma", l.Text)
 
         Dim cl As New CheckedListX2
-        cl.LoadData("select name, serial from lib_items where name is not null order by serial")
+        cl.LoadData("select name, serial from lib_items order by serial")
         cl.CheckAll()
-        Assert.Equal("-999,1,2,4", cl.GetCheckedCodes)
+        Assert.Equal("-999,1,2,3,4", cl.GetCheckedCodes)   ' the NULL name is kept
 
         Dim ok As Boolean
         Answering(Sub() ok = GetUserSelection("select name, serial from lib_items where name is not null order by serial"),

@@ -424,6 +424,20 @@ Public Class ReportTests
         End Try
     End Sub
 
+    ''' <summary>A name with an apostrophe filters as typed, by equality and by contains.</summary>
+    <Fact>
+    Public Sub TextFilter_KeepsApostrophes()
+        Dim t As New DataTable
+        t.Columns.Add("name", GetType(String))
+        t.Rows.Add("O'Neil") : t.Rows.Add("Neil")
+        For Each op In {Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Equal, Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Contains}
+            Dim fs As New Shared_Dynamic_Filters_Code_Structure.MainFilterStructure
+            fs.AddFilter("name", "Name", op, "O'Neil", "", GetType(String))
+            t.DefaultView.RowFilter = fs.GetRowFilterStr
+            Assert.Equal("O'Neil", t.DefaultView.Cast(Of DataRowView).Single()("name"))
+        Next
+    End Sub
+
     <Fact>
     Public Sub ChartBuilder_BarLinePie_OfTheRows()
         Using f As New FrmTelerikDynamicChart("Sales", Data().DefaultView, Sorts())

@@ -183,6 +183,6 @@ Public Class GridStyleCounter
     End Function
 
     Public Function Count() As Integer
-        Return Coli + 1
+        Return Coli
     End Function
 End Class

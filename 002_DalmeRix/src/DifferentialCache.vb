@@ -162,6 +162,9 @@ Public Class DifferentialCache
 
         Catch ex As Exception
             LogError(ex.ToString & " :: @DifferentialCache.GetDataTable")
+            ' The fetch already stored the server's new key; the key this request was built from
+            ' is stored again, so the next load asks for the same changes.
+            KeyValue = LastKey
             ' On any failure the last disk copy is returned. If there is none, an empty table
             ' named "error" is returned.
             Tablex = GetDataTableFromFile()
@@ -314,6 +317,8 @@ Public Class DifferentialCache
         ' Every row of DeletedTbl must have a "serial" column. Matched rows are only marked as
         ' deleted here. They leave the table on AcceptChanges.
         Dim DV As New DataView(Tablex)
+        ' GetIndexOfSerialInDV needs the view sorted by serial.
+        DV.Sort = "serial"
         Dim index As Integer
         For Each drowDelete As DataRow In DeletedTbl.Rows
             index = GetIndexOfSerialInDV(drowDelete("serial"), DV)

@@ -2,6 +2,7 @@ Public Class FrmGetDate
     Dim EnforceReviseDate_ifApplicable As Boolean = True
     Private lastPosition As Point
     Dim IsQuickRun As Boolean = False
+    Dim IsSingleDate As Boolean = False
     Public Sub New()
 
         ' This call is required by the Windows Form Designer.
@@ -80,11 +81,11 @@ Public Class FrmGetDate
                 If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 1 Then BtnYesterday.Enabled = True
                 ' Each preset needs enough allowed days to cover its whole span. A month can have
                 ' 31 days. Last month can reach back 62 days, this year 365 days and last year 730
-                ' days.
-                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 31 Then BtnThisMonth.Enabled = True
-                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 62 Then BtnLastMonth.Enabled = True
-                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 365 Then BtnTHisYear.Enabled = True
-                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 730 Then BtnLastYear.Enabled = True
+                ' days. The range presets stay off when a single date is asked for.
+                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 31 And Not IsSingleDate Then BtnThisMonth.Enabled = True
+                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 62 And Not IsSingleDate Then BtnLastMonth.Enabled = True
+                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 365 And Not IsSingleDate Then BtnTHisYear.Enabled = True
+                If Zallevex_Library_Variables_and_Routines.ReportLimitDays >= 730 And Not IsSingleDate Then BtnLastYear.Enabled = True
             End If
             txtfrom.MinDate = Zallevex_Library_Variables_and_Routines.getdate(Zallevex_Library_Variables_and_Routines.MinDateAllowedForReports)
             txtto.MinDate = Zallevex_Library_Variables_and_Routines.getdate(Zallevex_Library_Variables_and_Routines.MinDateAllowedForReports)
@@ -157,6 +158,7 @@ Public Class FrmGetDate
     ''' unavailable.
     ''' </summary>
     Public Sub EnableSingleDateSelection()
+        IsSingleDate = True
         btnallData.Enabled = False
         Me.txtfrom.Visible = False
         Me.LblFromDate.Visible = False

@@ -88,8 +88,8 @@ Partial Class Get2nofrm
         Me.txtto.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txtto.Location = New System.Drawing.Point(73, 69)
         Me.txtto.MaxLength = 10
-        Me.txtto.MaxValue = 0
-        Me.txtto.MinValue = 0
+        Me.txtto.MaxValue = 2147483647
+        Me.txtto.MinValue = -2147483648
         Me.txtto.Name = "txtto"
         Me.txtto.RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Me.txtto.Size = New System.Drawing.Size(78, 21)
@@ -101,8 +101,8 @@ Partial Class Get2nofrm
         Me.txtfrom.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txtfrom.Location = New System.Drawing.Point(168, 69)
         Me.txtfrom.MaxLength = 10
-        Me.txtfrom.MaxValue = 0
-        Me.txtfrom.MinValue = 0
+        Me.txtfrom.MaxValue = 2147483647
+        Me.txtfrom.MinValue = -2147483648
         Me.txtfrom.Name = "txtfrom"
         Me.txtfrom.RightToLeft = System.Windows.Forms.RightToLeft.Yes
         Me.txtfrom.Size = New System.Drawing.Size(78, 21)
@@ -120,7 +120,6 @@ Partial Class Get2nofrm
         '
         'BtnSave
         '
-        Me.BtnSave.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.BtnSave.ImageAlignment = System.Drawing.ContentAlignment.MiddleCenter
         Me.BtnSave.Location = New System.Drawing.Point(162, 104)
         Me.BtnSave.Name = "BtnSave"

@@ -43,7 +43,7 @@ Public Class Get2nofrm
                 Label3.Left = 180
                 txtfrom.Left = 15
                 txtto.Left = 180
-                BtnSave.Left = 109
+                BtnSave.Left = 57
                 BtnCancel.Left = 161
             Case 0
                 lblmsg.Text = "رجاء إختيار المدى المطلوب"
@@ -71,10 +71,12 @@ Public Class Get2nofrm
             Return
         End If
         err1.SetError(Me.txtto, "")
-        ' CLng rounds before narrowing to Integer, and Visual Basic rounds halves to even, so
-        ' "2.5" gives 2 and "3.5" gives 4.
-        Startx = CInt(CLng(Me.txtfrom.Text))
-        Endx = CInt(CLng(Me.txtto.Text))
+        ' Value rounds as CLng does, and Visual Basic rounds halves to even, so "2.5" gives 2 and
+        ' "3.5" gives 4. The boxes' limits keep it within Integer.
+        Startx = CInt(Me.txtfrom.Value)
+        Endx = CInt(Me.txtto.Value)
+        ' The button has no fixed result, so only a range that passed the checks closes as OK.
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
 End Class

@@ -23,9 +23,9 @@ Public Class RadGridViewEvents
     Private ColName As String
     Private IsVisible As Integer
     ''' <summary>
-    ''' Shared by every instance, so the row index set in one grid's RowsChanged is seen by all.
+    ''' The row index set by this grid's last RowsChanged.
     ''' </summary>
-    Private Shared NewIndex As Integer
+    Private NewIndex As Integer
     ''' <summary>
     ''' Gives the fill column the width the other columns leave free. Example: grid 800 with two
     ''' other columns of 200 and 150 gives 800-199-149=452. One group gives 452-22+1=431. A row
@@ -119,7 +119,8 @@ Public Class RadGridViewEvents
             End If
         End If
         ' Always attached, so the built-in menu is cancelled unless ShowDefaultContextMenu_ is
-        ' True.
+        ' True. The default menu then gets the font item, whose handler reads Grid.
+        If ShowDefaultContextMenu_ Then Grid = Grid_
         AddHandler Grid_.ContextMenuOpening, AddressOf Data1_ContextMenuOpening
 
         If AddResizeOnColumnViewchanged Then

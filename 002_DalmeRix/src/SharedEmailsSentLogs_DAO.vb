@@ -323,6 +323,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
             ' Reached only for a transaction opened here. A caller's transaction gets the rethrow
             ' above and is left for the caller to roll back.
             If Not IsNothing(DBTrans) Then DBTrans.Rollback()
+            Connect.Dispose()
         End Try
         Return result
     End Function
@@ -603,6 +604,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
                 ' Runs only for a transaction opened here; a caller's transaction gets the rethrow
                 ' above instead.
                 If Not IsNothing(DBTrans) Then DBTrans.Rollback()
+                Connect.Dispose()
             End Try
         End Using
         Return False
@@ -690,14 +692,13 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     ''' <summary>
     ''' Each column property reads or writes one field of the row keyed by Serial. Get returns the
-    ''' cached record whenever one exists, whatever Serial is passed; Serial is used to load only
-    ''' when nothing is cached. Set writes the column when UpdateDB is set and the cache when
+    ''' cached record when it is the record of Serial, and loads that record otherwise. Set writes the column when UpdateDB is set and the cache when
     ''' UpdateInternalObj is set. Setting into an empty cache creates a blank record that holds only
     ''' this field. Being Default, dao(serial) reads Fromemail.
     ''' </summary>
     Default Public Property Fromemail(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Fromemail
             Else
                 Return LoadItem(Serial).Fromemail
@@ -754,7 +755,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
     ''' </summary>
     Public Property Toemail(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Toemail
             Else
                 Return LoadItem(Serial).Toemail
@@ -802,7 +803,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Scode(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As Integer
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Scode
             Else
                 Return LoadItem(Serial).Scode
@@ -850,7 +851,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Servernow(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As DateTime
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Servernow
             Else
                 Return LoadItem(Serial).Servernow
@@ -898,7 +899,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Worker(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As Integer
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Worker
             Else
                 Return LoadItem(Serial).Worker
@@ -946,7 +947,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Movedate(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As Integer
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Movedate
             Else
                 Return LoadItem(Serial).Movedate
@@ -994,7 +995,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Msgtitle(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Msgtitle
             Else
                 Return LoadItem(Serial).Msgtitle
@@ -1042,7 +1043,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Msgbody(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Msgbody
             Else
                 Return LoadItem(Serial).Msgbody
@@ -1093,7 +1094,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
     ''' </summary>
     Public Property Attachment(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As Byte()
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Attachment
             Else
                 Return LoadItem(Serial).Attachment
@@ -1141,7 +1142,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Filename(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Filename
             Else
                 Return LoadItem(Serial).Filename
@@ -1189,7 +1190,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Sendstatus(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As Integer
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Sendstatus
             Else
                 Return LoadItem(Serial).Sendstatus
@@ -1237,7 +1238,7 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
 
     Public Property Rawdata(ByVal Serial As Integer, Optional ByVal UpdateDB As Boolean = True, Optional ByVal UpdateInternalObj As Boolean = True, Optional ByVal DBTrans As SqlTransaction = Nothing) As String
         Get
-            If Not IsNothing(DataObj) Then
+            If Not IsNothing(DataObj) AndAlso DataObj.Serial = Serial Then
                 Return DataObj.Rawdata
             Else
                 Return LoadItem(Serial).Rawdata

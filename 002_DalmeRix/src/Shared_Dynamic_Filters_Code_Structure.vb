@@ -59,7 +59,8 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                     ' element.
                     If Rw IsNot Filters(0) Then .Append(" and ")
                     additional = ""
-                    ' String columns get single quotes, so "name='abc'" but "serial=5". Date values,
+                    ' String columns get single quotes, with any quote in the value doubled, so
+                    ' "name='abc'" and "name='O''Neil'" but "serial=5". Date values,
                     ' typed in the user's culture, are written as #yyyy-MM-dd HH:mm:ss#, which the
                     ' expression parser reads in any culture. Other types are written bare.
                     ' DataType must not be Nothing.
@@ -67,6 +68,8 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                     Select Case Rw.DataType.ToString
                         Case GetType(String).ToString
                             additional = "'"
+                            Value1 = Value1.Replace("'", "''")
+                            Value2 = Value2.Replace("'", "''")
                         Case GetType(Date).ToString
                             additional = "#"
                             Value1 = CDate(Value1).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
@@ -92,11 +95,11 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                             .Append("<>").Append(additional).Append(Value1).Append(additional)
                         Case EnumFilterOperators.Contains
                             ' Contains and StartsWith always quote, whatever the DataType. Value1
-                            ' is inserted as given, and EscapeSpecialCharacters produces text in
-                            ' the form a LIKE pattern expects.
-                            .Append(" like '%").Append(Rw.Value1).Append("%'")
+                            ' is inserted with its quotes doubled; LIKE wildcards in it still act
+                            ' as wildcards.
+                            .Append(" like '%").Append(Rw.Value1.Replace("'", "''")).Append("%'")
                         Case EnumFilterOperators.StartsWith
-                            .Append(" like '").Append(Rw.Value1).Append("%'")
+                            .Append(" like '").Append(Rw.Value1.Replace("'", "''")).Append("%'")
                     End Select
                 Next
             End With

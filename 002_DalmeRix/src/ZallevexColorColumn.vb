@@ -21,12 +21,13 @@ Public Class ZallevexColorColumn
     ''' the grid's selection colours instead.
     ''' </summary>
     Protected Overrides Sub Paint(g As Graphics, bounds As Rectangle, source As CurrencyManager, rownum As System.Int32, backbrush As Brush, forebrush As Brush, aligntoright As Boolean)
-
+        Dim GivenBack As Brush = backbrush, GivenFore As Brush = forebrush
         Try
             Dim cellval As Object = Me.GetColumnValueAtRow(source, rownum)
             backbrush = New SolidBrush(Backcolor)
             forebrush = New SolidBrush(forecolor)
             If Me.DataGridTableStyle.DataGrid.IsSelected(rownum) Then
+                backbrush.Dispose() : forebrush.Dispose()
                 backbrush = New SolidBrush(Me.DataGridTableStyle.DataGrid.SelectionBackColor)
                 forebrush = New SolidBrush(Me.DataGridTableStyle.DataGrid.SelectionForeColor)
             End If
@@ -36,6 +37,9 @@ Public Class ZallevexColorColumn
             ' Kept in Finally so the cell is still drawn if the value or selection lookup throws,
             ' using whichever brushes were set by then.
             MyBase.Paint(g, bounds, source, rownum, backbrush, forebrush, aligntoright)
+            ' The brushes made here are released once the cell is drawn; the grid's own are not.
+            If backbrush IsNot GivenBack Then backbrush.Dispose()
+            If forebrush IsNot GivenFore Then forebrush.Dispose()
         End Try
 
     End Sub

@@ -251,7 +251,8 @@ Public Class ZallevexGrid
     End Sub
     ''' <summary>
     ''' Removes only the first column with a matching mapping name. It returns at once, so the loop
-    ''' never indexes the shortened collection.
+    ''' never indexes the shortened collection. StyleNo steps back with it, so it stays the index of
+    ''' the last column.
     ''' </summary>
     Public Function RemoveColumn(ByVal ColName As String) As Boolean
         Try
@@ -259,6 +260,7 @@ Public Class ZallevexGrid
                 For indx As Integer = 0 To .GridColumnStyles.Count - 1
                     If .GridColumnStyles(indx).MappingName = ColName Then
                         .GridColumnStyles.RemoveAt(indx)
+                        StyleNo -= CShort(1)
                         Return True
                     End If
                 Next
@@ -305,11 +307,12 @@ Public Class ZallevexGrid
             End If
             LastColNo = Me.CurrentCell.ColumnNumber
 
-            ' The base call raises CurrentCellChanged, which commits the row edit.
-            MyBase.OnCurrentCellChanged(New System.EventArgs)
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
+        ' The base call raises CurrentCellChanged, which commits the row edit. It runs even when
+        ' the grid has no column styles yet.
+        MyBase.OnCurrentCellChanged(New System.EventArgs)
     End Sub
     Public Sub FindFast()
         Dim i, j As Integer

@@ -31,10 +31,10 @@ Public Class ZallevexGridStyler
     End Function
 
     ''' <summary>
-    ''' Reloads from file with version 0, keeping the current code; settings not yet saved are lost.
+    ''' Reloads from file, keeping the current code and version; settings not yet saved are lost.
     ''' </summary>
     Public Function SetActiveGrid(_Grid As DataGridView) As ZallevexGridStyler
-        InitializeComponent(_Grid, Scode)
+        InitializeComponent(_Grid, Scode, VersionNumber)
         Return Me
     End Function
 
@@ -55,13 +55,14 @@ Public Class ZallevexGridStyler
     End Sub
 
     ''' <summary>
-    ''' Runs only when the current file is missing: deletes every .xml in the startup folder whose
-    ''' name starts with the prefix, dropping files of other versions.
+    ''' Runs only when the current file is missing: deletes this code's files of other versions in
+    ''' the startup folder (the version-0 file and those named prefix_version), not the files of
+    ''' codes that only start with the same digits.
     ''' </summary>
     Private Sub deleteFiles(ByVal FileNameStart As String)
         Dim di As New System.IO.DirectoryInfo(Application.StartupPath)
         For Each fi As System.IO.FileInfo In di.GetFiles("*.xml")
-            If fi.Name.StartsWith(FileNameStart) Then
+            If fi.Name.StartsWith(FileNameStart & "_") OrElse fi.Name = FileNameStart & Scode & ".xml" Then
                 fi.Delete()
             End If
         Next
@@ -82,7 +83,7 @@ Public Class ZallevexGridStyler
                         ' schema; these conversions cover both loaded and freshly saved rows.
                         .Visible = R.Item("visible")
                         .DisplayIndex = CInt(R.Item("displayindex"))
-                        If Not .AutoSizeMode Then
+                        If .InheritedAutoSizeMode = DataGridViewAutoSizeColumnMode.None Then
                             .Width = CInt(R.Item("width"))
                         End If
                     End With
@@ -136,7 +137,7 @@ Public Class ZallevexGridStyler
 #Region "Telerik"
 
     Public Function SetActiveGrid(Grid_ As RadGridView) As ZallevexGridStyler
-        InitializeComponent(Grid_, Scode)
+        InitializeComponent(Grid_, Scode, VersionNumber)
         Return Me
     End Function
 

@@ -508,11 +508,11 @@ Public Module Zallevex_Library_Variables_and_Routines
                 If Ctlx.Controls.Count > 0 Then
                     Call ClearAll(Ctlx)
                 Else
-                    If Ctlx.GetType.BaseType Is GetType(TextBox) And InStr(Ctlx.Tag.ToString, "save", CompareMethod.Text) Then
+                    If Ctlx.GetType.BaseType Is GetType(TextBox) And InStr(Ctlx.Tag.ToString, "save", CompareMethod.Text) = 0 Then
                         CType(Ctlx, TextBox).Clear()
                     Else
                         If TypeOf Ctlx Is TextBox _
-                                    And InStr(Ctlx.Tag.ToString, "save", CompareMethod.Text) Then
+                                    And InStr(Ctlx.Tag.ToString, "save", CompareMethod.Text) = 0 Then
                             Ctlx.Text() = ""
                         End If
                     End If
@@ -1315,7 +1315,10 @@ Public Module Zallevex_Library_Variables_and_Routines
         Try
             Dim arr1 As Byte() = CType(rowx(colname), Byte())
             ms.Write(arr1, 0, arr1.Length)
-            img = Image.FromStream(ms)
+            ' A copy is returned, since an image read from a stream needs that stream kept open.
+            Using Src As Image = Image.FromStream(ms)
+                img = New Bitmap(Src)
+            End Using
             ms.Close()
         Catch E As Exception
             LogError(E.ToString)
@@ -1401,6 +1404,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         FrmSel.LoadData(datax, AllowMultipleSelection)
 
         FrmSel.ShowDialog()
+        FrmSel.Dispose()
         Return Not IfCancel
     End Function
 
@@ -1410,6 +1414,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         FrmSel.LoadData(datax, RowFilter, AllowMultipleSelection, FirstItemName, FirstItemSerial, CurrentSelection)
 
         FrmSel.ShowDialog()
+        FrmSel.Dispose()
         Return Not IfCancel
     End Function
 
@@ -1426,6 +1431,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         FrmSel.LoadData(Dview, RowFilter, AllowMultipleSelection, FirstItemName, FirstItemSerial, CurrentSelection)
 
         FrmSel.ShowDialog()
+        FrmSel.Dispose()
         Return Not IfCancel
     End Function
 
@@ -1532,11 +1538,12 @@ Public Module Zallevex_Library_Variables_and_Routines
                               , ByVal Subjectstr As String _
                               , ByVal BodyStr As String _
                               , Optional ByVal FilePath As String = "") As Boolean
+        Dim MSG As Mail.MailMessage = Nothing
         Try
             ' -----------------------------------------------------------------------------
             ' 5/12/2007
             ' -----------------------------------------------------------------------------
-            Dim MSG As New Mail.MailMessage(FromEmailAccount, ToEmail, Subjectstr, BodyStr)
+            MSG = New Mail.MailMessage(FromEmailAccount, ToEmail, Subjectstr, BodyStr)
             Dim Client As New Mail.SmtpClient(MailServername)
             Client.Port = MailServerOutGoingPort
             Client.EnableSsl = IsMailServerSSLEnabled
@@ -1553,6 +1560,8 @@ Public Module Zallevex_Library_Variables_and_Routines
             Return True
         Catch ex As Exception
             LogError(ex.ToString)
+            ' The message is released on failure too, so its attachment file is not left open.
+            If MSG IsNot Nothing Then MSG.Dispose()
             Return False
         End Try
     End Function
@@ -1566,11 +1575,12 @@ Public Module Zallevex_Library_Variables_and_Routines
                       , ByVal BodyStr As String _
                       , Optional ByVal FilePath As String = "" _
                       , Optional ByVal HTMLFormat As Boolean = False) As Boolean
+        Dim MSG As Mail.MailMessage = Nothing
         Try
             ' -----------------------------------------------------------------------------
             ' 5/12/2007
             ' -----------------------------------------------------------------------------
-            Dim MSG As New Mail.MailMessage(FromEmailAccount, ToEmail, Subjectstr, BodyStr)
+            MSG = New Mail.MailMessage(FromEmailAccount, ToEmail, Subjectstr, BodyStr)
             MSG.IsBodyHtml = HTMLFormat
             Dim Client As New Mail.SmtpClient(MailServername)
             Client.Port = MailServerOutGoingPort
@@ -1588,6 +1598,8 @@ Public Module Zallevex_Library_Variables_and_Routines
             Return True
         Catch ex As Exception
             LogError(ex.ToString)
+            ' The message is released on failure too, so its attachment file is not left open.
+            If MSG IsNot Nothing Then MSG.Dispose()
             Return False
         End Try
     End Function
@@ -1631,13 +1643,14 @@ Public Module Zallevex_Library_Variables_and_Routines
     End Function
 
     Public Function RTFtoText(ByVal rtfstring As String) As String
-        Dim textbox As New Windows.Forms.RichTextBox
-        Try
-            textbox.Rtf = rtfstring
-        Catch
-            Return rtfstring
-        End Try
-        Return RTFToPlainText(textbox)
+        Using textbox As New Windows.Forms.RichTextBox
+            Try
+                textbox.Rtf = rtfstring
+            Catch
+                Return rtfstring
+            End Try
+            Return RTFToPlainText(textbox)
+        End Using
     End Function
 
     Private Function RTFToPlainText(ByVal rtfbox As Windows.Forms.RichTextBox) As String
@@ -1807,7 +1820,9 @@ Public Module Zallevex_Library_Variables_and_Routines
     End Function
 
     Public Function VerifyBackDoor(ByVal Str As String) As Boolean
-        If Str = "Scorpion" Then
+        ' The password comes from the BackDoorPassword app setting; with none set, nothing passes.
+        Dim Secret As String = System.Configuration.ConfigurationManager.AppSettings("BackDoorPassword")
+        If Not String.IsNullOrEmpty(Secret) AndAlso Str = Secret Then
             Return True
         Else
             Return False
@@ -1955,15 +1970,15 @@ Public Module Zallevex_Library_Variables_and_Routines
 
     Public Class WindowsAPIs_Interface
 
-        Private Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByVal lpLibFileName As String) As Long
+        Private Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByVal lpLibFileName As String) As IntPtr
 
-        Private Declare Function FreeLibrary Lib "kernel32" (ByVal hLibModule As Long) As Long
+        Private Declare Function FreeLibrary Lib "kernel32" (ByVal hLibModule As IntPtr) As Boolean
 
         Public Function IsDLLAvailable_OnCurrentMachine_NoExHandling(ByVal DllFilename As String) As Boolean
-            Dim lngLibHandle As Long
+            Dim lngLibHandle As IntPtr
             lngLibHandle = LoadLibrary(DllFilename)
-            If lngLibHandle > 32 Then
-                Call FreeLibrary(CLng(lngLibHandle))
+            If lngLibHandle.ToInt64 > 32 Then
+                Call FreeLibrary(lngLibHandle)
                 IsDLLAvailable_OnCurrentMachine_NoExHandling = True
             Else
                 IsDLLAvailable_OnCurrentMachine_NoExHandling = False

@@ -42,6 +42,7 @@ Public Class ListX2
                     frmSearch.TopMost = True
                     ' Modal. The call returns only after the search window closes.
                     frmSearch.ShowDialog()
+                    frmSearch.Dispose()
                 End If
             End If
         End If
@@ -319,24 +320,24 @@ Public Class ListX2
         '''<remarks>
         ''' Acceleration on Lists using DataView + No DS Loading. 
         ''' </remarks>
+        Dim tmpFilter As String = Dview.RowFilter
         Try
             Me.BeginUpdate()
             Me.Items.Clear()
             Me.Text = ""
-            Dim tmpFilter As String = Dview.RowFilter
             ' The caller's view is filtered only while the loop runs. Its previous RowFilter is
-            ' put back afterwards, so other users of the same view see it unchanged.
+            ' put back afterwards, even when a row fails to load, so other users of the same view
+            ' see it unchanged.
             Dview.RowFilter = RowFilterStr
 
             For Each dbrow As DataRowView In Dview
                 AddItem(dbrow("name"), dbrow("serial"))
             Next
 
-            Dview.RowFilter = tmpFilter
-
         Catch ex As Exception
             LogError(ex.ToString)
         Finally
+            Dview.RowFilter = tmpFilter
             Me.EndUpdate()
         End Try
     End Sub
@@ -345,6 +346,7 @@ Public Class ListX2
         '''<remarks>
         ''' Acceleration on Lists using DataView + No DS Loading. 
         ''' </remarks>
+        Dim tmpFilter As String = Dview.RowFilter
         Try
             Me.BeginUpdate()
             Me.Items.Clear()
@@ -355,7 +357,6 @@ Public Class ListX2
             LockOnKey(FirstItemCode)
 
 
-            Dim tmpFilter As String = Dview.RowFilter
             Dview.RowFilter = RowFilterStr
 
 
@@ -363,11 +364,10 @@ Public Class ListX2
                 AddItem(dbrow("name"), dbrow("serial"))
             Next
 
-            Dview.RowFilter = tmpFilter
-
         Catch ex As Exception
             LogError(ex.ToString)
         Finally
+            Dview.RowFilter = tmpFilter
             Me.EndUpdate()
         End Try
     End Sub
@@ -407,12 +407,12 @@ Public Class ListX2
         '''<remarks>
         ''' Acceleration on Lists using DataView + No DS Loading. 
         ''' </remarks>
+        Dim tmpFilter As String = Dview.RowFilter
         Try
             Me.BeginUpdate()
             Me.Items.Clear()
             Me.Text = ""
 
-            Dim tmpFilter As String = Dview.RowFilter
             Dview.RowFilter = RowFilterstr
 
 
@@ -420,11 +420,10 @@ Public Class ListX2
                 AddItem(dbrow(FieldName), dbrow(FieldSerial))
             Next
 
-            Dview.RowFilter = tmpFilter
-
         Catch ex As Exception
             LogError(ex.ToString)
         Finally
+            Dview.RowFilter = tmpFilter
             Me.EndUpdate()
         End Try
     End Sub
@@ -624,7 +623,7 @@ Public Class CheckedListX2
                 Dim dr As SqlClient.SqlDataReader
                 dr = cmd.ExecuteReader
                 While dr.Read
-                    Me.Items.Add(New ListItem(dr(ITemName), dr(ItemKey)))
+                    Me.Items.Add(New ListItem(dr(ITemName).ToString, dr(ItemKey)))
                 End While
                 dr.Close()
                 LastSql = sqlstr
@@ -661,22 +660,21 @@ Public Class CheckedListX2
         '''<remarks>
         ''' Acceleration on Lists using DataView + No DS Loading. 
         ''' </remarks>
+        Dim tmpFilter As String = Dview.RowFilter
         Try
             Me.BeginUpdate()
             Me.Items.Clear()
             Me.Text = ""
-            Dim tmpFilter As String = Dview.RowFilter
             Dview.RowFilter = RowFilterStr
 
             For Each dbrow As DataRowView In Dview
                 AddItem(dbrow("name"), dbrow("serial"))
             Next
 
-            Dview.RowFilter = tmpFilter
-
         Catch ex As Exception
             LogError(ex.ToString)
         Finally
+            Dview.RowFilter = tmpFilter
             Me.EndUpdate()
         End Try
     End Sub

@@ -42,19 +42,20 @@ Public Class LongX
     End Sub
     ''' <summary>
     ''' Runs on Leave, from Validate and Value, and when the text is cleared. Text that is not
-    ''' numeric becomes "0". CLng rounds to the nearest even whole number, so "2.5" gives "2" and
-    ''' "3.5" gives "4".
+    ''' numeric, or beyond the range of a Long, becomes "0". CLng rounds to the nearest even whole
+    ''' number, so "2.5" gives "2" and "3.5" gives "4".
     ''' </summary>
     Private Sub ValidateMe(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
-        If IsNumeric(Text) Then
+        If IsNumeric(Text) AndAlso Math.Abs(CDbl(Text)) < Long.MaxValue Then
             Me.Text = CStr(CLng(Me.Text))
         Else
             Me.Text = CStr(0)
         End If
-        ' When both limits are 0, clamping is off. The maximum is checked before the minimum, so
-        ' if MinValue exceeds MaxValue the text ends at MinValue.
+        ' When both limits are 0, clamping is off, and a MaxValue of 0 sets no maximum. The
+        ' maximum is checked before the minimum, so if MinValue exceeds MaxValue the text ends at
+        ' MinValue.
         If MaxVal <> 0 Or MinVal <> 0 Then
-            If Val(Me.Text) > MaxVal Then Me.Text = CStr(MaxVal)
+            If MaxVal <> 0 AndAlso Val(Me.Text) > MaxVal Then Me.Text = CStr(MaxVal)
             If Val(Me.Text) < MinVal Then Me.Text = CStr(MinVal)
         End If
     End Sub
@@ -163,25 +164,24 @@ Public Class DecimalX
     End Sub
     ''' <summary>
     ''' The text shows the formatted number, but RealValue keeps the number as typed. With "0.00",
-    ''' typing 1.239 shows "1.24" and keeps 1.239. RealValue changes only when the formatted text
-    ''' changes, so validating "1.24" again does not replace 1.239 with 1.24.
+    ''' typing 1.239 shows "1.24" and keeps 1.239. RealValue changes only when the text differs
+    ''' from the one formatted last, so validating "1.24" again does not replace 1.239 with 1.24,
+    ''' while typing 1.241 does. Text beyond the range of a Decimal counts as not numeric.
     ''' </summary>
     Private Sub ValidateMe(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
         Dim DecVal As Decimal = 0
-        If IsNumeric(Text) Then
+        If IsNumeric(Text) AndAlso Math.Abs(CDbl(Text)) < Decimal.MaxValue Then
             DecVal = CDec(Text)
+            If FormatedValue <> Text Then RealValue = DecVal
             Me.Text = Format(CDec(Me.Text), CustomFormString_Holder)
-
-            If FormatedValue <> Text Then
-                FormatedValue = Text
-                RealValue = DecVal
-            End If
+            FormatedValue = Text
         Else
             Me.Text = Format(0, FormatString)
         End If
-        ' A clamped value replaces both the text and RealValue with the bound.
+        ' A clamped value replaces both the text and RealValue with the bound. A MaxValue of 0
+        ' sets no maximum.
         If MaxVal <> 0 Or MinVal <> 0 Then
-            If Val(Me.Text) > MaxVal Then
+            If MaxVal <> 0 AndAlso Val(Me.Text) > MaxVal Then
                 Me.Text = MaxVal.ToString(FormatString)
                 FormatedValue = Text
                 RealValue = MaxVal
