@@ -251,6 +251,21 @@ Public Class EmailTests
         Assert.True(Carries(raw, Path.Combine(Application.StartupPath, "temp", xls)))
     End Sub
 
+    <Fact>
+    Public Sub FrmEmailTelerikReport_Keeps_The_Callers_Body_Above_The_Signature()
+        EmailSignature = "Regards, Accounts"
+        Try
+            Using f As New FrmEmailTelerikReport(NewReport("Signed report"), "Signed", New List(Of String), "client@example.com", "Please find the report attached")
+                f.Show()
+                Dim body = FindAll(Of Control)(f).First(Function(c) c.Name = "txtbody").Text
+                Assert.StartsWith("Please find the report attached", body)
+                Assert.EndsWith("Regards, Accounts", body)
+            End Using
+        Finally
+            EmailSignature = ""
+        End Try
+    End Sub
+
     ' ---- job 4: the sent-mail archive ----
 
     <Fact>

@@ -534,4 +534,23 @@ Public Class ExcelGridTests
         End Using
         Assert.Equal("2Banana2,3Cherry,4Date,5Elder", Names(server))
     End Sub
+
+    ' ---------------------------------------------------------------- Excel import: a header with a gap
+
+    <Fact>
+    Public Sub ImportWithHeaderReadsEachColumnUnderItsOwnHeader()
+        Dim xlsx = Path.Combine(Dir, "gap.xlsx")
+        WriteXlsx(xlsx)
+        ' The Prices sheet gets a column with no header between item and price.
+        Using fs As New FileStream(xlsx, FileMode.Open), z As New ZipArchive(fs, ZipArchiveMode.Update)
+            z.GetEntry("xl/worksheets/sheet2.xml").Delete()
+            Using w As New StreamWriter(z.CreateEntry("xl/worksheets/sheet2.xml").Open())
+                w.Write("<?xml version=""1.0""?>" & Sheet({"item", "", "price"}, {"Apple", "fresh", "1.5"}, {"Pear", "ripe", "2"}))
+            End Using
+        End Using
+        Dim t As New DataTable
+        Assert.Equal(ExcelImporter.EnumResult.Success, ExcelImporter.ImportRawFileToDataTable(xlsx, t, True, "Prices"))
+        Assert.Equal({"item", "price"}, t.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
+        Assert.Equal("Apple|1.5;Pear|2", Cells(t))
+    End Sub
 End Class

@@ -446,4 +446,53 @@ Public Class ReportTests
             Assert.Equal(Telerik.WinControls.UI.ChartAreaType.Pie, chart.AreaType)
         End Using
     End Sub
+
+    ''' <summary>A report over a DataSet (neither a table nor a view) keeps its rows; search leaves it be and advanced setup is hidden.</summary>
+    <Fact>
+    Public Sub Viewer_ShowsADataSetSource_SearchAndSetupLeaveIt()
+        Dim ds As New DataSet : ds.Tables.Add(Data())
+        Dim rep = NewReport()
+        rep.DataSource = ds
+        ShowTelerikReport(rep, "Sales", SortCriteria:=Sorts(), _ReportUID:=Uid)
+        Dim f = Viewer()
+        Assert.Same(ds, f.GetInternalTelerikReportObject.DataSource)
+        Assert.Equal("Sales Report|Beta 5|Alpha 3|Gamma 8|", Lines(f))
+        Ctl(Of Button)(f, "BtnFind").PerformClick()
+        Assert.Equal(Telerik.WinControls.ElementVisibility.Collapsed, Member(Of Telerik.WinControls.RadItem)(f, "MnuBtnAdvancedSetup").Visibility)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateHtml_QuotesEachAttribute_LeavesTheTextAlone()
+        Assert.Equal("<P align=""center"">Total = 5</P>", DynamicReportTemplate.GetHtml("<P align=center>Total = 5</P>"))
+        Assert.Equal("<FONT face=""Arial"" size=""4"">Hi</FONT>", DynamicReportTemplate.GetHtml("<FONT face=Arial size=4>Hi</FONT>"))
+        Assert.Equal("<P style=""color: red"" align=""right"">Hi</P>", DynamicReportTemplate.GetHtml("<P style=""color: red"" align=right>Hi</P>"))
+    End Sub
+
+    <Fact>
+    Public Sub Template_ImageRowWithNoText_IsPutOnTheReport()
+        Dim c As New DataTable("contents")
+        c.Columns.Add("template", GetType(Integer)) : c.Columns.Add("ReportSection", GetType(Integer)) : c.Columns.Add("ContentType", GetType(Integer))
+        c.Columns.Add("Height", GetType(Decimal)) : c.Columns.Add("Text", GetType(String)) : c.Columns.Add("Image", GetType(Byte()))
+        Dim png As Byte()
+        Using bmp As New System.Drawing.Bitmap(4, 4), ms As New MemoryStream
+            bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png) : png = ms.ToArray
+        End Using
+        c.Rows.Add(1, DynamicReportTemplate.ReportSections.ReportHeader, DynamicReportTemplate.ContentTypes.Image, 50D, DBNull.Value, png)
+        Dim rep = NewReport()
+        Using tp As New DynamicReportTemplate
+            tp.BuildReport_Using_Template(rep, 1, c, Uid)
+        End Using
+        Assert.Single(rep.Items.Find(GetType(R.PictureBox), True))
+    End Sub
+
+    <Fact>
+    Public Sub SecuringAPdfThatCannotBeEncrypted_KeepsTheFile()
+        Dim p = Path.Combine(NewFolder("rept"), "again")
+        Assert.True(CBool(Fn("ExportTelerikReportToPDF", p, NewReport())))
+        Dim secured = File.ReadAllBytes(p & ".pdf")
+        ' Already print-only, so it cannot be encrypted a second time.
+        SecureExported_PDF_File_Without_ExceptionHandling(p & ".pdf")
+        Assert.Equal(secured, File.ReadAllBytes(p & ".pdf"))
+        Assert.False(File.Exists(p & "_.pdf"))
+    End Sub
 End Class

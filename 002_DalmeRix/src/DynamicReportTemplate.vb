@@ -96,7 +96,7 @@ Public Class DynamicReportTemplate
                             ' rows. Example: rows of 40 and 60 px on an existing 50 px header give
                             ' 150 px.
                             ReportSectionsClass.PageHeader.Height += New Telerik.Reporting.Drawing.Unit(drv("Height"), Telerik.Reporting.Drawing.UnitType.Pixel)
-                            SetContent(ReportSectionsClass.PageHeader, drv("ContentType"), drv("Height"), Rep.Width, drv("Text"), drv("Image"))
+                            SetContent(ReportSectionsClass.PageHeader, drv("ContentType"), drv("Height"), Rep.Width, drv("Text").ToString, drv("Image"))
                         Case ReportSections.PageFooter
                             If IsNothing(ReportSectionsClass.PageFooter) Then
                                 ReportSectionsClass.PageFooter = New Telerik.Reporting.PageFooterSection()
@@ -107,7 +107,7 @@ Public Class DynamicReportTemplate
                                 ReportSectionsClass.PageFooter.Visible = True
                             End If
                             ReportSectionsClass.PageFooter.Height += New Telerik.Reporting.Drawing.Unit(drv("Height"), Telerik.Reporting.Drawing.UnitType.Pixel)
-                            SetContent(ReportSectionsClass.PageFooter, drv("ContentType"), drv("Height"), Rep.Width, drv("Text"), drv("Image"))
+                            SetContent(ReportSectionsClass.PageFooter, drv("ContentType"), drv("Height"), Rep.Width, drv("Text").ToString, drv("Image"))
                         Case ReportSections.ReportHeader
                             If IsNothing(ReportSectionsClass.ReportHeader) Then
                                 ReportSectionsClass.ReportHeader = New Telerik.Reporting.ReportHeaderSection()
@@ -118,7 +118,7 @@ Public Class DynamicReportTemplate
                                 ReportSectionsClass.ReportHeader.Visible = True
                             End If
                             ReportSectionsClass.ReportHeader.Height += New Telerik.Reporting.Drawing.Unit(drv("Height"), Telerik.Reporting.Drawing.UnitType.Pixel)
-                            SetContent(ReportSectionsClass.ReportHeader, drv("ContentType"), drv("Height"), Rep.Width, drv("Text"), drv("Image"))
+                            SetContent(ReportSectionsClass.ReportHeader, drv("ContentType"), drv("Height"), Rep.Width, drv("Text").ToString, drv("Image"))
                         Case ReportSections.ReportFooter
                             If IsNothing(ReportSectionsClass.ReportFooter) Then
                                 ReportSectionsClass.ReportFooter = New Telerik.Reporting.ReportFooterSection()
@@ -129,7 +129,7 @@ Public Class DynamicReportTemplate
                                 ReportSectionsClass.ReportFooter.Visible = True
                             End If
                             ReportSectionsClass.ReportFooter.Height += New Telerik.Reporting.Drawing.Unit(drv("Height"), Telerik.Reporting.Drawing.UnitType.Pixel)
-                            SetContent(ReportSectionsClass.ReportFooter, drv("ContentType"), drv("Height"), Rep.Width, drv("Text"), drv("Image"))
+                            SetContent(ReportSectionsClass.ReportFooter, drv("ContentType"), drv("Height"), Rep.Width, drv("Text").ToString, drv("Image"))
                     End Select
                 Next
                 ReportSectionsClass = Nothing
@@ -302,6 +302,7 @@ Public Class DynamicReportTemplate
         Dim newStr, cutStr As String    ' strings for internal work
         Dim i, index As Integer         ' indexes
         Dim getIt As Boolean            ' write the contents of the source string or not
+        Dim inTag As Boolean            ' between "<" and ">"
 
         cutStr = str    ' assign the string to cut
         newStr = cutStr ' assign the string to return
@@ -312,21 +313,27 @@ Public Class DynamicReportTemplate
         For i = 0 To str.Length - 1
             If cutStr(i) = "<"c Then
                 getIt = False
-            ElseIf cutStr(i) = "="c Then
+                inTag = True
+            ElseIf inTag And Not getIt And cutStr(i) = "="c And Not (i + 1 < str.Length AndAlso cutStr(i + 1) = """"c) Then
                 getIt = True
                 ' index tracks where source character i now sits in newStr, shifted by the quotes
                 ' already inserted; the quote goes after the "=". Example: <P align=center>Hi</P>
-                ' becomes <P align="center">Hi</P>.
+                ' becomes <P align="center">Hi</P>. A value already quoted, and an "=" in the text
+                ' between tags, are left as they are.
                 newStr = newStr.Insert(index + 1, """")
                 index = index + 1
-            ElseIf getIt And cutStr(i) = ">"c Then
+            ElseIf getIt And (cutStr(i) = ">"c Or Char.IsWhiteSpace(cutStr(i))) Then
+                ' White space ends the value too, so each attribute gets its own quotes.
+                getIt = False
+                inTag = (cutStr(i) <> ">"c)
                 newStr = newStr.Insert(index, """")
                 index = index + 1
+            ElseIf cutStr(i) = ">"c Then
+                inTag = False
             End If
             index = index + 1
         Next
-        ' A value that was already quoted gets doubled quotes, as in align=""x"", and this
-        ' collapses them back to one.
+        ' Doubled quotes, as in align=""x"", collapse to one.
         newStr = newStr.Replace("""""", """")
         ' ... return the resulting string
         Return newStr

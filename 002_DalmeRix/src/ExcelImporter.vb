@@ -194,15 +194,19 @@ Public Class ExcelImporter
                     Dim SheetObj = Gradix.Sheets(GetSheetIndex(filePath, SheetName))
                     Dim RangeObj = SheetObj.UsedRange
                     Dim cell
+                    ' The sheet column (1-based) that each column of Tablex reads from.
+                    Dim SheetColumns As New List(Of Integer)
                     '//check if header
                     If FileHasHeader Then
                         ' Cells is 1-based and relative to the UsedRange's top-left cell, so i
-                        ' + 1 reads header cells 1 to Count. Blank header cells add no column.
+                        ' + 1 reads header cells 1 to Count. Blank header cells add no column,
+                        ' and the sheet columns below them are not read.
                         For i As Integer = RowIndex To RangeObj.Columns.Count - 1
                             cell = RangeObj.Cells(1, i + 1).value2
                             If Not IsNothing(cell) Then
                                 If cell.ToString.Trim.Length > 0 Then
                                     Tablex.Columns.Add(cell.ToString)
+                                    SheetColumns.Add(i + 1)
                                 End If
                             End If
                         Next
@@ -217,7 +221,7 @@ Public Class ExcelImporter
                         For J As Integer = 0 To Tablex.Columns.Count - 1 'loop tru all columns
                             ' Text is the formatted display string, so every column of Tablex
                             ' must accept strings.
-                            RowObj.Item(J) = RangeObj.Cells(I + 1, J + 1).text
+                            RowObj.Item(J) = RangeObj.Cells(I + 1, If(FileHasHeader, SheetColumns(J), J + 1)).text
                         Next
                         Tablex.Rows.Add(RowObj)
                     Next
@@ -228,8 +232,6 @@ Public Class ExcelImporter
                     Gradix.Close()
                     Gradix = Nothing
                     EnumResults = EnumResult.Success
-                    ExcelProcess.Workbooks.Close()
-                    ExcelProcess = Nothing
 
                 Catch ex As Exception
                     Dim errors As String = ex.ToString _
@@ -237,6 +239,12 @@ Public Class ExcelImporter
                     LogError(errors)
                     ' Rows already added to Tablex stay in it.
                     EnumResults = EnumResult.Error_
+                Finally
+                    ' Closing the Workbooks collection also closes a workbook left open by an
+                    ' error, and Quit ends this Excel instance.
+                    ExcelProcess.Workbooks.Close()
+                    ExcelProcess.Quit()
+                    ExcelProcess = Nothing
                 End Try
                 System.Threading.Thread.CurrentThread.CurrentCulture = CurentCultureBackUp
             Else
@@ -281,14 +289,16 @@ Public Class ExcelImporter
                     Gradix.Close()
                     Gradix = Nothing
                     sheetsTable.EnumResults = EnumResult.Success
-                    ExcelProcess.Workbooks.Close()
-                    ExcelProcess = Nothing
 
                 Catch ex As Exception
                     Dim errors As String = ex.ToString _
                         + " :: Dalmerix.ExcelDllImporter.GetSheetsNamesList"
                     LogError(errors)
 
+                Finally
+                    ExcelProcess.Workbooks.Close()
+                    ExcelProcess.Quit()
+                    ExcelProcess = Nothing
                 End Try
                 System.Threading.Thread.CurrentThread.CurrentCulture = CurentCultureBackUp
             Else
@@ -322,14 +332,18 @@ Public Class ExcelImporter
             'close workbook
             Gradix.Close()
             Gradix = Nothing
-            ExcelProcess.Workbooks.Close()
-            ExcelProcess = Nothing
 
         Catch ex As Exception
             Dim errors As String = ex.ToString _
                 + " :: Dalmerix.ExcelImporter.GetSheetIndex"
             LogError(errors)
 
+        Finally
+            If Not IsNothing(ExcelProcess) Then
+                ExcelProcess.Workbooks.Close()
+                ExcelProcess.Quit()
+                ExcelProcess = Nothing
+            End If
         End Try
         Return SheetIndex
     End Function

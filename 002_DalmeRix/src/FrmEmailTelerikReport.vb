@@ -87,14 +87,14 @@ Public Class FrmEmailTelerikReport
     End Sub
 
     ''' <summary>
-    ''' Load runs after the constructor. A non-empty EmailSignature therefore replaces any body
-    ''' passed to New with four blank lines followed by the signature.
+    ''' Load runs after the constructor. A non-empty EmailSignature is therefore added after any
+    ''' body passed to New, following four line breaks.
     ''' </summary>
     Private Sub FrmEmailReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         txtmailserver.Text = MailServer
         txtemailusername.Text = EmailUSerName
         txtemailpassword.Text = EmailPassword
-        If EmailSignature.Length > 0 Then txtbody.Text = Environment.NewLine & Environment.NewLine & Environment.NewLine & Environment.NewLine & EmailSignature
+        If EmailSignature.Length > 0 Then txtbody.Text = txtbody.Text & Environment.NewLine & Environment.NewLine & Environment.NewLine & Environment.NewLine & EmailSignature
     End Sub
 
     ''' <summary>

@@ -49,6 +49,7 @@ Public Class FrmTelerikDynamicChart
 
         If Me.ValidateMe(True) = True Then
             Me.Cursor = Cursors.WaitCursor
+            Chart1.SuspendUpdate()
             Try
                 Dim WorkingDataSet As New DataSet("D")
                 Dim CatgoryMember As String = CType(Me.txtmainfield.Items(Me.txtmainfield.SelectedIndex), ZallevexCTLS2.ListItem).MyValue

@@ -51,13 +51,15 @@ Public Class FrmTelerikReportViewer
         If Not IsNothing(RepObject.DataSource) Then
             ' Only an exact DataTable or DataView is captured. Any other source leaves
             ' ReportDataSourceTBL Nothing, and the padding and section formatting steps are then
-            ' skipped.
+            ' skipped, so advanced setup is hidden as well.
             If RepObject.DataSource.GetType Is GetType(DataTable) Then
                 Me.ReportDataSourceTBL = RepObject.DataSource
             ElseIf RepObject.DataSource.GetType Is GetType(DataView) Then
                 ' ToTable builds a new table, so the order column, padding rows and date text
                 ' columns added later change only this copy and not the caller's view.
                 ReportDataSourceTBL = CType(RepObject.DataSource, DataView).ToTable
+            Else
+                Me.MnuBtnAdvancedSetup.Visibility = Telerik.WinControls.ElementVisibility.Collapsed
             End If
         Else
             ' With no data source there is no table to count padding rows in, so advanced setup is
@@ -254,7 +256,7 @@ Public Class FrmTelerikReportViewer
                         ' search is not recursive, so only items directly under the report can be
                         ' matched.
                         For Each row As DataRow In DsAdvancedFormatting.Tables("sections").Rows
-                            If Not IsNothing(ReportObj.Items.Find(row("idname"), False)) Then
+                            If ReportObj.Items.Find(row("idname"), False).Length > 0 Then
                                 Dim section As Telerik.Reporting.ReportItemBase = ReportObj.Items.Find(row("idname"), False)(0)
                                 '----------------------------------- Handling section visbility
                                 If row("visible") = 1 Then
@@ -315,10 +317,10 @@ Public Class FrmTelerikReportViewer
         End Try
 
         '------------------------------  View List in Telerik Report View
-        ReportObj.DataSource = ReportDataSourceTBL
+        If Not IsNothing(ReportDataSourceTBL) Then ReportObj.DataSource = ReportDataSourceTBL
         ' The report is bound to the working table, so a DataView source is replaced by the copy
         ' taken in the constructor. That copy includes the added order column and the padding
-        ' rows.
+        ' rows. Any other source stays as the report has it.
         RepViewer1.Report = ReportObj
 
         '---------------------------- automatic adjustment of the report  format by templates
@@ -484,7 +486,7 @@ Public Class FrmTelerikReportViewer
         For Each itm As ZallevexCTLS2.ListItem In Me.CriteriaList
             '------------------------- For Date Columns , add extra Search Field ------------------
             Dim TargetColName As String = itm.MyValue.Replace("=", ""), DateBeforeExtractorAddedColName As String = ""
-            If Not IsNothing(ReportDataSourceTBL.Columns(TargetColName)) Then
+            If Not IsNothing(ReportDataSourceTBL) AndAlso Not IsNothing(ReportDataSourceTBL.Columns(TargetColName)) Then
                 If ReportDataSourceTBL.Columns(TargetColName).DataType Is GetType(Date) Then
                     '------------------------ add extra  traget column for before
                     DateBeforeExtractorAddedColName = TargetColName & GetDateColumnAutoEndPrefix

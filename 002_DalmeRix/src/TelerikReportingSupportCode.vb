@@ -265,9 +265,10 @@ Module TelerikReportingSupportCode
             ElseIf GetType(Telerik.Reporting.ReportItem).IsAssignableFrom(obj.GetType) Then
                 Dim ri As Telerik.Reporting.ReportItem = obj
                 AddProperty(ri.Name, ri.GetType.ToString, EnumReportObjectProperty.Visible, ri.Visible)
-                ' Only the number is stored, for example "10" for 10pt. The unit is taken from the
-                ' control when the setting is restored.
-                AddProperty(ri.Name, ri.GetType.ToString, EnumReportObjectProperty.Fontsize, ri.Style.Font.Size.Value)
+                ' Only the number is stored, for example "10" for 10pt, with a point for any
+                ' fraction ("10.5") as Val reads it back. The unit is taken from the control when
+                ' the setting is restored.
+                AddProperty(ri.Name, ri.GetType.ToString, EnumReportObjectProperty.Fontsize, ri.Style.Font.Size.Value.ToString(Globalization.CultureInfo.InvariantCulture))
                 AddProperty(ri.Name, ri.GetType.ToString, EnumReportObjectProperty.FontBold, ri.Style.Font.Bold)
                 For Each itm As Object In ri.Items
                     ParseItems(itm)
@@ -293,14 +294,14 @@ Module TelerikReportingSupportCode
                     Select Case CInt(rw.Item("PropertyType"))
                         Case EnumReportObjectProperty.FontBold
 
-                            If obj.GetType.IsAssignableFrom(GetType(Telerik.Reporting.TextBox)) Then
+                            If GetType(Telerik.Reporting.TextBox).IsAssignableFrom(obj.GetType) Then
                                 Dim tb As Telerik.Reporting.TextBox = obj
                                 With tb.Style.Font
                                     .Bold = CBool(rw.Item("value"))
                                 End With
                             End If
                         Case EnumReportObjectProperty.Fontsize
-                            If obj.GetType.IsAssignableFrom(GetType(Telerik.Reporting.TextBox)) Then
+                            If GetType(Telerik.Reporting.TextBox).IsAssignableFrom(obj.GetType) Then
                                 Dim tb As Telerik.Reporting.TextBox = obj
 
                                 With tb.Style.Font

@@ -95,7 +95,8 @@ Public Module TelerikSharedCode_Reporting
         System.IO.File.Delete(FilePath)
         Application.DoEvents()
         SecureExported_PDF_File_WithExceptionHandling(FilePath_CopyFile, FilePath)
-        ' The copy is still present only if encryption failed.
-        If File.Exists(FilePath_CopyFile) Then File.Delete(FilePath_CopyFile)
+        ' The copy is still present only if encryption failed. It is then the only intact file,
+        ' so it goes back in place of the partial output.
+        If File.Exists(FilePath_CopyFile) Then File.Copy(FilePath_CopyFile, FilePath, True) : File.Delete(FilePath_CopyFile)
     End Sub
 End Module

@@ -189,7 +189,8 @@ Public Module TelerikSharedCode_WinFormsControls
             ' BeginUpdate is matched by EndUpdate in the Finally, so the control leaves update
             ' mode even if the loop throws.
             CTL.BeginUpdate()
-            For Each R As RadListDataItem In CTL.SelectedItems
+            ' A copy is walked, since each unselect removes the item from SelectedItems.
+            For Each R As RadListDataItem In CTL.SelectedItems.ToList
                 R.Selected = False
             Next
 
@@ -1346,7 +1347,7 @@ Public Module TelerikSharedCode_WinFormsControls
                     If this_itm.IsModified Then NewGridContent_HasBeenModified = True : Exit For
                 Next
 
-                If PPPropValue.Length > 0 Then _RadPropertyGrd.FilterDescriptors(0).Value = PPPropValue '-- 2013.08.07 
+                If Not String.IsNullOrEmpty(PPPropValue) Then _RadPropertyGrd.FilterDescriptors(0).Value = PPPropValue '-- 2013.08.07 
             End If
             Return NewGridContent_HasBeenModified
         End Function

@@ -7,6 +7,10 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Application
         Public ReadOnly Property Workbooks As New Workbooks
+
+        ' Workbooks are read whole on Open, so there is no Excel process to end.
+        Public Sub Quit()
+        End Sub
     End Class
 
     Public Class ApplicationClass

@@ -115,6 +115,9 @@ Namespace Telerik.WinControls.UI
             End Set
         End Property
 
+        Public Sub SuspendUpdate()
+        End Sub
+
         Public Sub ResumeUpdate()
             Invalidate()
         End Sub
