@@ -236,7 +236,8 @@ Public Class ExcelGridTests
             Lang = Languages.English
             Assert.Equal("No data to display", p.GetLocalizedString(Localization.RadGridStringId.NoDataText))
             Assert.Equal("Between", p.GetLocalizedString("FilterFunctionsBetween"))
-            Assert.Equal("", p.GetLocalizedString("NoSuchId"))
+            ' A string not listed gets the built-in default.
+            Assert.Equal(New Localization.RadGridLocalizationProvider().GetLocalizedString("NoSuchId"), p.GetLocalizedString("NoSuchId"))
         Finally
             Lang = oldLang
             Localization.RadGridLocalizationProvider.CurrentProvider = Nothing

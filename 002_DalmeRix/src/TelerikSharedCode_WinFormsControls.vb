@@ -1311,9 +1311,8 @@ Public Module TelerikSharedCode_WinFormsControls
             End Select
 
             ' Any id not matched above ends here, and so does any Lang other than Arabic or
-            ' English. The base provider is never consulted, so an unlisted grid string shows as
-            ' empty text, not as the built-in default.
-            Return String.Empty
+            ' English. The base provider then gives its built-in default text.
+            Return MyBase.GetLocalizedString(id)
         End Function
     End Class
 #End Region
