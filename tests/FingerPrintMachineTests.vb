@@ -95,6 +95,31 @@ Public Class FingerPrintMachineTests
     End Sub
 
     <Fact>
+    Public Sub Connect_ReadFails_ClosesWaitFormAndDisconnects()
+        File.AppendAllLines(TerminalFile, {"1,1,1,2026-13-01 16:30"})
+        ' While the wait form stays open it takes an answer of its own; the message box is answered OK.
+        Dim ok As Action(Of Form) = Sub(m)
+                                        If Not TypeOf m Is FrmLoading_Wait Then Answer("OK")(m)
+                                    End Sub
+        Try
+            Using f As New FrmConnect
+                Ctl(Of ComboBox)(f, "txtIPAddress").Text = "127.0.0.1"
+                Ctl(Of TextBox)(f, "txtPort").Text = Port
+                Ctl(Of CheckBox)(f, "ChckNoCommPass").Checked = False
+                Ctl(Of TextBox)(f, "txtCommPassword").Text = "1234"
+                Answering(Sub() Run(f, "btnConnect_Click", Nothing, EventArgs.Empty), ok, ok)
+                Assert.Contains("No Data Returns From Machine", Messages.Single())
+                Assert.Empty(Application.OpenForms.OfType(Of FrmLoading_Wait)())
+                Assert.Equal("Connect", Ctl(Of Button)(f, "btnConnect").Text)
+            End Using
+            WriteTerminal("1234")
+            Assert.False(ReadsTerminal())
+        Finally
+            FrmLoading_Wait.CloseForm_Custom()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ConnectStatus_Failures_GiveTheErrorCode()
         Dim fp As New FingerPrintMachineSharedData
         Dim pw = FingerPrintMachineSharedData.EnumCommPasswords.Password
@@ -120,6 +145,26 @@ Public Class FingerPrintMachineTests
         Assert.Null(r.ResultTbl)
         Assert.Equal("Reading Data From Machine Failed, Error -201", r.ErrorString)
         Assert.Equal("-201", fp.GetAttendanceLog(New BooleanCustomResult(False, ""), False).ErrorString)
+    End Sub
+
+    <Fact>
+    Public Sub GetAttendanceLog_ReadFailsAfterConnect_GivesErrorText()
+        Dim fp As New FingerPrintMachineSharedData
+        Dim status = fp.ConnectStatus("127.0.0.1", Port, "1234", FingerPrintMachineSharedData.EnumCommPasswords.Password, True)
+        ' The link to the terminal is lost between the connect and the read.
+        fp.DisconnectMachine(status, True)
+        Dim r = fp.GetAttendanceLog(status, True)
+        Assert.Null(r.ResultTbl)
+        Assert.Equal("Reading Data From Machine Failed, Error -203", r.ErrorString)
+    End Sub
+
+    <Fact>
+    Public Sub GetAttendanceLog_TwiceOnOneInstance_GivesEachPunchOnce()
+        Dim fp As New FingerPrintMachineSharedData
+        Dim status = fp.ConnectStatus("127.0.0.1", Port, "1234", FingerPrintMachineSharedData.EnumCommPasswords.Password, True)
+        fp.GetAttendanceLog(status, True)
+        Dim tbl = fp.GetAttendanceLog(status, True).ResultTbl
+        Assert.Equal({0, 1, 2, 3, 4}, tbl.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Count_"))))
     End Sub
 
     <Fact>
@@ -196,6 +241,14 @@ Public Class FingerPrintMachineTests
     End Sub
 
     <Fact>
+    Public Sub SaveSheet_WithoutTable_ShowsError()
+        Using g As New FrmGrid_Main(Nothing, Nothing, "fpmt")
+            Answering(Sub() Run(g, "BtnSaveSheet_Click", Nothing, EventArgs.Empty), Answer("OK"))
+        End Using
+        Assert.Contains("Error Occurd While Trying To Save Attendance Log", Messages.Single())
+    End Sub
+
+    <Fact>
     Public Sub ClearLog_EmptiesTerminalAndWritesBackup()
         Dim backups = Path.Combine(Application.StartupPath, "Backups")
         Dim hadFolder = Directory.Exists(backups)
@@ -213,6 +266,27 @@ Public Class FingerPrintMachineTests
             File.Delete(made)
         Finally
             If Not hadFolder AndAlso Directory.Exists(backups) AndAlso Directory.GetFiles(backups).Length = 0 Then Directory.Delete(backups)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClearLog_BackupFails_KeepsTerminalLog()
+        Dim backups = Path.Combine(Application.StartupPath, "Backups")
+        Dim aside = backups & "-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim hadFolder = Directory.Exists(backups)
+        If hadFolder Then Directory.Move(backups, aside)
+        ' A file where the Backups folder belongs: the backup cannot be written.
+        File.WriteAllText(backups, "")
+        Dim c = Connect()
+        Try
+            Using g As New FrmGrid_Main(c.Item2, c.Item1, "fpmt")
+                Answering(Sub() Run(g, "btnClearLog_Click", Nothing, EventArgs.Empty), Answer("Yes"), Answer("OK"))
+            End Using
+            Assert.Contains("Unexpected Error Occurd!", Messages(1))
+            Assert.Equal(6, File.ReadAllLines(TerminalFile).Length)
+        Finally
+            File.Delete(backups)
+            If hadFolder Then Directory.Move(aside, backups)
         End Try
     End Sub
 

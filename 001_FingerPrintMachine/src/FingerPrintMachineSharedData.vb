@@ -76,6 +76,7 @@ Public Class FingerPrintMachineSharedData
                 ' re-enable it.
                 xCZKEM.EnableDevice(iMachineNumber, False)
                 If xCZKEM.ReadGeneralLogData(xCZKEM.MachineNumber) Then '' for all users
+                    newrecords.Clear()
                     If xCZKEM.IsTFTMachine(iMachineNumber) Then
                         ' Each loop pass yields one punch until the SDK returns False, and each
                         ' row is numbered from 0 by counter. Times are built without zero padding,
@@ -87,20 +88,20 @@ Public Class FingerPrintMachineSharedData
                         End While
                     Else
                         While xCZKEM.GetGeneralLogData(iMachineNumber, idwTMachineNumber, idwEnrollNumber, idwEMachineNumber, idwVerifyMode, idwInOutMode, idwYear, idwMonth, idwDay, idwHour, idwMinute)
-                            Dim rowx As DataRow = SharedData.GetAttendanceTbl_DirectFromMachine(counter, idwTMachineNumber, idwTMachineNumber, idwEnrollNumber, idwVerifyMode, idwInOutMode, idwDay & "/" & idwMonth & "/" & idwYear, idwHour & ":" & idwMinute)
+                            Dim rowx As DataRow = SharedData.GetAttendanceTbl_DirectFromMachine(counter, idwEMachineNumber, idwTMachineNumber, idwEnrollNumber, idwVerifyMode, idwInOutMode, idwDay & "/" & idwMonth & "/" & idwYear, idwHour & ":" & idwMinute)
                             AddNewRecordsToList(rowx)
                             counter += 1
                         End While
                     End If
-                    ' newrecords lives as long as this instance, so a second read on the same
-                    ' instance returns the earlier rows as well as the new ones.
+                    ' newrecords is emptied when a read starts, so a second read on the same
+                    ' instance returns only the rows read then.
                     Dim ResultTbl As DataTable = SharedData.ImportDataRowsToTable(newrecords)
                     Tbl = ResultTbl
                     Return New DatatableCustomResult(ResultTbl, "")
                 Else
-                    ' This path returns the connection's error text, which is empty when the
-                    ' connection succeeded.
-                    Return New DatatableCustomResult(Nothing, ConnectionStatus.ErrorString)
+                    ' This message is only logged. The caller gets the SDK error code, or "No Data
+                    ' Returns From Machine" when the code is 0.
+                    Throw New DalmeRix.ZallevexException("Reading Data From Machine Failed!")
                 End If
             Else
                 ' This message is only logged. The caller gets the SDK error code, or "No Data

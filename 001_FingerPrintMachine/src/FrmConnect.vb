@@ -33,20 +33,21 @@ Public Class FrmConnect
         Try
             Me.SuspendLayout()
             txtPort.Text = My.Settings.Port
-            'Load Saved IP Addresses into the dropdown box
-            If System.IO.File.Exists(IPPath) Then
-                Dim ds As New DataSet
-                ds.ReadXml(IPPath)
-                txtIPAddress.LoadData(ds.Tables(TblXName).DefaultView)
-                txtIPAddress.Text = My.Settings.IPAddress
-            End If
-
+            ' The argument is read before the saved IP addresses, so a bad IP file cannot skip it.
             FileName_Argument = Environment.GetCommandLineArgs(1)
 
             Dim FullPath = Application.StartupPath + "\" + FileName_Argument + ".xml"
 
             If My.Computer.FileSystem.FileExists(FullPath) Then
                 My.Computer.FileSystem.DeleteFile(FullPath)
+            End If
+
+            'Load Saved IP Addresses into the dropdown box
+            If System.IO.File.Exists(IPPath) Then
+                Dim ds As New DataSet
+                ds.ReadXml(IPPath)
+                txtIPAddress.LoadData(ds.Tables(TblXName).DefaultView)
+                txtIPAddress.Text = My.Settings.IPAddress
             End If
         Catch Ex As Exception
             LogError(Ex.ToString + ": :@FrmGrid_FrmMain.New")
@@ -73,6 +74,11 @@ Public Class FrmConnect
                     btnConnect.Text = "Disconnect"
                     Dim GetAttendanceLog As DatatableCustomResult = FingerPrintSharedData.GetAttendanceLog(ConnectResult, True)
                     If GetAttendanceLog.ErrorString.Trim.Length > 0 Then
+                        ' Nothing is shown: the read left the device disabled, so disconnecting
+                        ' re-enables it, and the button goes back to Connect.
+                        Call FrmLoading_Wait.CloseForm_Custom()
+                        FingerPrintSharedData.DisconnectMachine(ConnectResult, True)
+                        btnConnect.Text = "Connect"
                         MsgBox(GetAttendanceLog.ErrorString)
                     Else
                         ConnectionStatus = ConnectResult
@@ -96,6 +102,7 @@ Public Class FrmConnect
             End Try
 
         Finally
+            Call FrmLoading_Wait.CloseForm_Custom()
             Me.Cursor = Cursors.Default
         End Try
     End Sub

@@ -103,15 +103,8 @@ Public Class FrmGrid_Main
                 DSX.Tables(0).TableName = CStr(Date.Now)
                 Dim FileName = DSX.Tables(0).TableName.Replace("/", "-")
                 FileName = FileName.Replace(":", "-")
-                ' The device log is cleared before the backup file is written. If ClearLog fails,
-                ' the method returns and no backup file is created.
-                Dim TmpConRes As BooleanCustomResult = FingerPrintSharedData.ClearLog(ConStatus, True)
-
-                If Not TmpConRes.Result Then
-                    MsgBox("Error Occurd while Trying to Clear Log, Please Make Sure The Machine Is Connected First", MsgBoxStyle.Critical, "Machine Is Not Connected")
-                    Return
-                End If
-
+                ' The backup file is written before the device log is cleared, so a failed
+                ' backup leaves the log on the device.
                 ' File.Exists is false for a folder, so CreateDirectory always runs. It leaves an
                 ' existing Backups folder as it is.
                 If Not IO.File.Exists(Application.StartupPath & "\Backups") Then
@@ -122,6 +115,13 @@ Public Class FrmGrid_Main
                 IO.File.Create(fullpath).Dispose()
                 'Write XML
                 DSX.WriteXml(fullpath)
+
+                Dim TmpConRes As BooleanCustomResult = FingerPrintSharedData.ClearLog(ConStatus, True)
+
+                If Not TmpConRes.Result Then
+                    MsgBox("Error Occurd while Trying to Clear Log, Please Make Sure The Machine Is Connected First", MsgBoxStyle.Critical, "Machine Is Not Connected")
+                    Return
+                End If
             End If
         Catch x As UnauthorizedAccessException
             MsgBox("Cannot Clear Log -Unauthorized Access Attempt!-, Please Try Again Later", MsgBoxStyle.Critical, "Unauthorized Access")
@@ -158,12 +158,6 @@ Public Class FrmGrid_Main
         Dim Save_DialoG As New SaveFileDialog
         ''Create A New DataSet To Add The Back Up Table
         Dim Backup_DataSet As New DataSet
-        ''Original table
-        Dim Old_Table As DataTable = CType(grdAttendsLog.DataSource, System.Data.DataTable)
-        ''Add A Copy Of The Original table For The BackupDataSet.
-        Backup_DataSet.Tables.Add(Old_Table.Copy())
-        ''Set Table Name For Displaying It Correctly In The GridView Later
-        Backup_DataSet.Tables(0).TableName = "TblX"
 
         ' Sets the current file name filter string, which determines
         ' the choices that appear in the "Files of Type" box in the
@@ -178,6 +172,12 @@ Public Class FrmGrid_Main
         Save_DialoG.FileName = FileName_Argument & ".xml"
 
         Try
+            ''Original table
+            Dim Old_Table As DataTable = CType(grdAttendsLog.DataSource, System.Data.DataTable)
+            ''Add A Copy Of The Original table For The BackupDataSet.
+            Backup_DataSet.Tables.Add(Old_Table.Copy())
+            ''Set Table Name For Displaying It Correctly In The GridView Later
+            Backup_DataSet.Tables(0).TableName = "TblX"
             Dim sfn As String = Save_DialoG.FileName
             Backup_DataSet.WriteXml(Application.StartupPath & "\" & sfn)
             If IO.File.Exists(Application.StartupPath & "\" & sfn) Then
