@@ -180,6 +180,29 @@ Public Class VirdiTests
     End Sub
 
     <Fact>
+    Public Sub Clear_KeepsPunchesWrittenAfterTheRead()
+        Punch(1, "20240301", "080000")
+        Punch(2, "20240302", "080000")
+        Dim backups = Path.Combine(Application.StartupPath, "Backups")
+        Dim hadFolder = Directory.Exists(backups)
+        Dim before = If(hadFolder, Directory.GetFiles(backups).ToList(), New List(Of String))
+        Dim f = OpenForm()
+        ' The clock writes a punch after the form has read the log.
+        Punch(3, "20240303", "080000")
+        Dim said As New List(Of String)
+
+        Answering(Sub() TestSupport.Click(f, "Clear"), Answer("Yes", said))
+        Dim written = Directory.GetFiles(backups).Except(before).ToList()
+        Try
+            Assert.Equal(1, CInt(Sql.Scalar("select count(*) from tEnter")))
+            Assert.Equal(3, CInt(Sql.Scalar("select L_UID from tEnter")))
+        Finally
+            written.ForEach(AddressOf File.Delete)
+            If Not hadFolder Then Directory.Delete(backups)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WrongPassword_ShowsErrorAndFormStaysOpen()
         Punch(1, "20240301", "080000")
         SetSettings(Sql.ServerName, "UNIS", SqlServerFixture.Login, "wrong")
@@ -193,6 +216,24 @@ Public Class VirdiTests
         Assert.Contains("Cannot Read Attendance Log From Database", said.Single())
         Assert.True(f.Visible AndAlso Not f.IsDisposed)
         Assert.Empty(GridRows(f))
+    End Sub
+
+    ' ---- TEnter.GetDataTable ----
+
+    <Fact>
+    Public Sub GetDataTable_DatabaseError_ReachesTheCaller()
+        Dim t As New TEnter("Server=" & Sql.ServerName & ";Database=UNIS;User ID=" & SqlServerFixture.Login & ";Password=wrong", "UNIS")
+        Dim ex = Assert.ThrowsAny(Of Exception)(Function() t.GetDataTable(New List(Of TEnter.EnumColumns) From {TEnter.EnumColumns.L_UID}, Nothing))
+        Assert.Contains("Login failed", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub GetDataTable_ContainsWithDoubleSpace_FindsTheRow()
+        Sql.Execute("insert into tEnter (C_Date, C_Time, L_UID, C_Name) values ('20240301', '080000', 1, 'red blue'), ('20240301', '090000', 2, 'green')")
+        Dim t As New TEnter(Sql.ConnectionString(), "UNIS")
+        Dim search As New TEnter.Criteria(TEnter.EnumColumns.C_Name, TEnter.EnumDataType.Txt, "red  blue", TEnter.EnumOperation.Contains)
+        Dim d0 = t.GetDataTable(New List(Of TEnter.EnumColumns) From {TEnter.EnumColumns.L_UID}, New List(Of TEnter.Criteria) From {search}).Tables("d0")
+        Assert.Equal({1}, d0.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("L_UID"))))
     End Sub
 
     ' ---- GetAttendanceLog's rules ----

@@ -8,6 +8,9 @@ Public Class DatabaseUtilities
     Dim Password As String = ""
     Dim ServerName As String = ""
     Dim ConnectionString As String = ""
+    ' Date, time, terminal, user and mode of each row the last GetAttendanceLog read; ClearTable
+    ' deletes only these.
+    Dim ReadKeys As DataTable = Nothing
 
 
     Public Enum EnumCheckType
@@ -124,6 +127,7 @@ Public Class DatabaseUtilities
 
             Count += 1
         Next
+        ReadKeys = Used.DefaultView.ToTable(False, "C_Date", "C_Time", "L_TID", "L_UID", "L_Mode")
         ' These source columns are dropped only after the loop, because every row reads them
         ' above.
         With Used.Columns
@@ -141,19 +145,26 @@ Public Class DatabaseUtilities
 #End Region
 
     ''' <summary>
-    ''' Empties tEnter entirely, with no filter. Call it only after the log from GetAttendanceLog
-    ''' has been stored.
+    ''' Deletes from tEnter the rows the last GetAttendanceLog read, so punches written since then
+    ''' stay. Call it only after the log from GetAttendanceLog has been stored.
     ''' </summary>
     Public Function ClearTable() As Boolean
         Dim sqlConnection1 As New SqlClient.SqlConnection(ConnectionString)
         sqlConnection1.Open()
-        Dim sqlComm As New SqlClient.SqlCommand("TRUNCATE TABLE tEnter", sqlConnection1)
+        Dim sqlComm As New SqlClient.SqlCommand("DELETE FROM tEnter WHERE C_Date = @C_Date AND C_Time = @C_Time AND L_TID = @L_TID AND L_UID = @L_UID AND L_Mode = @L_Mode", sqlConnection1)
         Try
-            sqlComm.ExecuteNonQuery()
-            sqlConnection1.Close()
+            For Each Row As DataRow In ReadKeys.Rows
+                sqlComm.Parameters.Clear()
+                For Each Col As DataColumn In ReadKeys.Columns
+                    sqlComm.Parameters.AddWithValue("@" & Col.ColumnName, Row.Item(Col))
+                Next
+                sqlComm.ExecuteNonQuery()
+            Next
             Return True
         Catch ex As Exception
             Throw ex
+        Finally
+            sqlConnection1.Close()
         End Try
     End Function
 

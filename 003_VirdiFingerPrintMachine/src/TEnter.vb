@@ -118,8 +118,8 @@ Public Class TEnter
             If RowNumberEnable = False Then
                 .Append(GetSortQuery(SortColumns, RandomResults))
             Else
-                ' s captures "with tbl as (...)select " before top, the range or the ";" are
-                ' added. The count statement reuses that prefix, so it sees the same CTE without
+                ' s captures "with tbl as (...)select " before top, the range, the order or the ";"
+                ' are added. The count statement reuses that prefix, so it sees the same CTE without
                 ' the row range or top. For example, FromValue 11 and ToValue 20 return rows 11 to
                 ' 20, since between is inclusive, and d1 still counts every filtered row.
                 .Append(")select ")
@@ -136,6 +136,7 @@ Public Class TEnter
                 If RowNumber.Enable Then
                     .Append(" where RowNumber between ").Append(CInt(RowNumber.FromValue)).Append(" and ").Append(CInt(RowNumber.ToValue))
                 End If
+                .Append(" order by RowNumber")
                 .Append(";").Append(s).Append(" count(*) as RowsCount from tbl")
                 s = Nothing
 
@@ -181,13 +182,13 @@ Public Class TEnter
                     Next
 
                 Catch ex As Exception
-                    ' Errors are rethrown only when a transaction was passed, wrapped in a plain
-                    ' Exception that carries ex.ToString as its message. Without a transaction, ds
-                    ' is returned holding whatever Fill produced, possibly no tables.
+                    ' Errors are rethrown, with or without a transaction, wrapped in a plain
+                    ' Exception that carries ex.ToString as its message.
                     LogError(ex, " ::TEnter.GetDataTable")
-                    If Not IsNothing(DBTrans) Then
-                        Throw New Exception(ex.ToString)
-                    End If
+                    Throw New Exception(ex.ToString)
+                Finally
+                    ' A connection made here is released here; a transaction's stays open.
+                    If IsNothing(DBTrans) Then con.Dispose()
                 End Try
             End Using
 
@@ -579,14 +580,14 @@ Public Class TEnter
         Return s
     End Function
     ''' <summary>
-    ''' Splits on single spaces. Outside quotes, words are joined with And or Or according to
+    ''' Splits on runs of spaces. Outside quotes, words are joined with And or Or according to
     ''' ContainsType; Empty_ adds no joiner, so the words run together. Inside a quoted phrase they
     ''' are joined with near. For example, red "big dog" with And_ gives red And "big near dog".
     ''' </summary>
     Private Function GetSearchQuery(ByVal Str As String, Optional ByVal ContainsType As EnumCondition_And_Or = EnumCondition_And_Or.And_) As String
         Dim sb As New StringBuilder
         Dim SearchKeyWords() As String
-        SearchKeyWords = Str.Split(" "c)
+        SearchKeyWords = Str.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Dim i As Integer
         i = 0
         Dim InDoubleQ As Boolean
@@ -609,8 +610,9 @@ Public Class TEnter
 
                     End If
                 End If
-                ' A token flips the phrase state once, whatever number of quotes it holds.
-                If SearchKeyWords(i).Contains(Chr(34)) Then
+                ' A token flips the phrase state only when it holds an odd number of quotes, so
+                ' a quoted single word such as "red" opens and closes its phrase.
+                If (SearchKeyWords(i).Length - SearchKeyWords(i).Replace(Chr(34), "").Length) Mod 2 = 1 Then
                     If InDoubleQ Then
                         InDoubleQ = False
                     Else
