@@ -168,7 +168,7 @@ Public Class FrmDynamicFilterDataSource
 #Region "الترجمة"
     Private Sub TranslateForm()
         ' The designer texts are Arabic, so only English needs replacing.
-        If Zallevex_Library_Variables_and_Routines.Lang = Language.english Then
+        If Zallevex_Library_Variables_and_Routines.Lang = Languages.English Then
             chkapply.Text = "Auto Apply"
             BtnApply.Text = "Apply Filters"
             btnreset.Text = "Cancel All Filters"
@@ -192,42 +192,42 @@ Public Class FrmDynamicFilterDataSource
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
 
                     ' A language other than Arabic or English falls through to the default text.
-                    Case Language.arabic
+                    Case Languages.Arabic
                         Return "رجاء إختيار معيار البحث . . . "
-                    Case Language.english
+                    Case Languages.English
                         Return "Please Select Search Field"
 
                 End Select
             Case EnumTranslationText.Please_Select_Search_Operator
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
 
-                    Case Language.arabic
+                    Case Languages.Arabic
                         Return "رجاء إختيار معامل البحث . . . "
-                    Case Language.english
+                    Case Languages.English
                         Return "Please Select Search Operator"
 
                 End Select
             Case EnumTranslationText.Confirm_Adding_Critieria_Without_Value
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
 
-                    Case Language.arabic
+                    Case Languages.Arabic
                         Return "تأكيد إضافة الشرط للبحث عن بيان بدون قيمة . . ."
-                    Case Language.english
+                    Case Languages.English
                         Return "Confirm Adding Filter Condition without Value ?"
 
                 End Select
             Case EnumTranslationText.Please_Enter_Value_In_Numbers_Only
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
-                    Case Language.arabic
+                    Case Languages.Arabic
                         Return "رجاء إدخال القيمة المطلوبة بالأرقام فقط . . . "
-                    Case Language.english
+                    Case Languages.English
                         Return "Please Enter Value in Numbers Only . . . "
                 End Select
             Case EnumTranslationText.Confirm_Searching_For_EmptyString
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
-                    Case Language.arabic
+                    Case Languages.Arabic
                         Return "تأكيد إضافة الشرط للبحث عن بيان خالى . . . "
-                    Case Language.english
+                    Case Languages.English
                         Return "Confirm Searching for Empty Values ?"
                 End Select
         End Select

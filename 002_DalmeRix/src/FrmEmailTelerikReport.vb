@@ -149,9 +149,9 @@ Public Class FrmEmailTelerikReport
         Catch ex As Exception
             LogError(ex.ToString)
             Select Case Lang
-                Case Languagee.Arabic
+                Case Languages.Arabic
                     Msg("لم يتم التمكن من عرض الملف . . . ", "", Nothing, False)
-                Case Languagee.English
+                Case Languages.English
                     MsgBox("Unable to Preview File . . . ", MsgBoxStyle.Critical)
             End Select
             Exit Sub
@@ -163,9 +163,9 @@ Public Class FrmEmailTelerikReport
     Private Function ValidateME() As Boolean
         If txtsubject.Text.Trim.Length = 0 Then
             Select Case Lang
-                Case Languagee.Arabic
+                Case Languages.Arabic
                     Msg("رجاء إدخال عنوان للرساله . . . ", "", Nothing, False)
-                Case Languagee.English
+                Case Languages.English
                     MsgBox("Please enter Email Subject . . . ", MsgBoxStyle.Critical)
             End Select
             txtsubject.Focus()
@@ -173,9 +173,9 @@ Public Class FrmEmailTelerikReport
         End If
         If txtto.Text.Length = 0 Then
             Select Case Lang
-                Case Languagee.Arabic
+                Case Languages.Arabic
                     Msg("رجاء إدخال عنوان المرسل له . . . ", "", Nothing, False)
-                Case Languagee.English
+                Case Languages.English
                     MsgBox("Please enter The to email Field . . . ", MsgBoxStyle.Critical)
             End Select
             txtto.Focus()
@@ -289,10 +289,10 @@ Public Class FrmEmailTelerikReport
                     Throw New Exception()
                 End If
                 Select Case Lang
-                    Case Languagee.Arabic
+                    Case Languages.Arabic
                         Msg("تم إرسال رسالة البريد الإليكترونى . . . ", "", Nothing, False)
                         Me.Close()
-                    Case Languagee.English
+                    Case Languages.English
                         MsgBox("Email Sent Successfully . . . ", MsgBoxStyle.Information)
                         Me.Close()
                 End Select
@@ -300,18 +300,18 @@ Public Class FrmEmailTelerikReport
             Catch ex As System.Net.Mail.SmtpFailedRecipientException
                 LogError(ex.ToString & " :: @FrmEmailTelerikReport.SaveData , SMTP Failed Exception")
                 Select Case Lang
-                    Case Languagee.Arabic
+                    Case Languages.Arabic
                         Msg("رجاء مراجعه إسم المستخدم و كلمه المرور لهذا البريد الإليكترونى . . .", "", Nothing, False)
-                    Case Languagee.English
+                    Case Languages.English
                         MsgBox("Email Password or UserName is not correct or Email Box not found . . . .", MsgBoxStyle.Critical)
                 End Select
                 Exit Sub
             Catch ex As Exception
                 LogError(ex.ToString & " :: @FrmEmailTelerikReport.SaveData")
                 Select Case Lang
-                    Case Languagee.Arabic
+                    Case Languages.Arabic
                         Msg("لم يتم التمكن من اللإرسال ، رجاء مراجعه الإنترنت او تجربه إمتداد مختلف للملف . . . ", "", Nothing, False)
-                    Case Languagee.English
+                    Case Languages.English
                         MsgBox("Unable to send email, Please check your internet Connectivity or Try to send the File with Different Format . . . ", MsgBoxStyle.Critical)
                 End Select
                 Exit Sub
@@ -327,12 +327,12 @@ Public Class FrmEmailTelerikReport
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles closeimage.Click
         Select Case Lang
-            Case Languagee.Arabic
+            Case Languages.Arabic
                 If Conf("إغلاق الشاشه ؟", False) Then
                     IfCancel = True
                     Me.Close()
                 End If
-            Case Languagee.English
+            Case Languages.English
                 If MsgBox("Cancel Email ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     IfCancel = True
                     Me.Close()
@@ -403,9 +403,9 @@ Public Class FrmEmailTelerikReport
         Catch ex As Exception
             LogError(ex.ToString)
             Select Case Lang
-                Case Languagee.Arabic
+                Case Languages.Arabic
                     Msg("لم يتم التمكن من عرض الملف . . . ", "", Nothing, False)
-                Case Languagee.English
+                Case Languages.English
                     MsgBox("Unable to Preview File . . . ", MsgBoxStyle.Critical)
             End Select
             Exit Sub

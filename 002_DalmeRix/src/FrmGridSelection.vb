@@ -61,12 +61,12 @@ Public Class FrmGridSelection
         End Try
         ' Any other language keeps the designer's English texts.
         Select Case Lang
-            Case eLang.Arabic
+            Case Languages.Arabic
                 List1.RightToLeft = RightToLeft.Yes
                 Me.lbltitle.Text = "برجاء إختيار الأعمده"
                 Me.CheckAllMnu.Text = "اختيار الكل"
                 Me.UnCheckAllMnu.Text = "الغاء الاختيار للكل"
-            Case eLang.English
+            Case Languages.English
         End Select
         List1.BringToFront()
     End Sub

@@ -110,7 +110,7 @@ Public Module Shared_Dynamic_Filters_Code_Structure
             ' This is Shared so the FilterDetailsRow constructor can call it. A language or
             ' operator not listed here falls through to "No Translation".
             Select Case Lang
-                Case EnumLanuages.Arabic
+                Case Languages.Arabic
                     Select Case _Op
                         Case EnumFilterOperators.Between : Return "بين"
                         Case EnumFilterOperators.Equal : Return "يساوى"
@@ -120,7 +120,7 @@ Public Module Shared_Dynamic_Filters_Code_Structure
                         Case EnumFilterOperators.Contains : Return "يحتوى على"
                         Case EnumFilterOperators.StartsWith : Return "يبدأ بـ"
                     End Select
-                Case EnumLanuages.English
+                Case Languages.English
                     Select Case _Op
                         Case EnumFilterOperators.Between : Return "between"
                         Case EnumFilterOperators.Equal : Return "equals "

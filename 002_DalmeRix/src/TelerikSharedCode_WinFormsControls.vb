@@ -525,771 +525,771 @@ Public Module TelerikSharedCode_WinFormsControls
                     ' Ids written as string literals are matched as raw strings, so a literal must
                     ' equal the id the grid asks for, character for character.
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "فى ما بين"
-                        Case Lang_Enum.English : Return "Between"
+                        Case Languages.Arabic : Return "فى ما بين"
+                        Case Languages.English : Return "Between"
                     End Select
                 Case RadGridStringId.FilterFunctionContains
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يحتوى على"
-                        Case Lang_Enum.English : Return "Contains"
+                        Case Languages.Arabic : Return "يحتوى على"
+                        Case Languages.English : Return "Contains"
                     End Select
                 Case RadGridStringId.FilterFunctionDoesNotContain
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يحتوى على"
-                        Case Lang_Enum.English : Return "Does not contain"
+                        Case Languages.Arabic : Return "لا يحتوى على"
+                        Case Languages.English : Return "Does not contain"
                     End Select
                 Case RadGridStringId.FilterFunctionEndsWith
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ينتهى بـ"
-                        Case Lang_Enum.English : Return "Ends with"
+                        Case Languages.Arabic : Return "ينتهى بـ"
+                        Case Languages.English : Return "Ends with"
                     End Select
                 Case RadGridStringId.FilterFunctionEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يساوى"
-                        Case Lang_Enum.English : Return "Equals"
+                        Case Languages.Arabic : Return "يساوى"
+                        Case Languages.English : Return "Equals"
                     End Select
                 Case RadGridStringId.FilterFunctionGreaterThan
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من"
-                        Case Lang_Enum.English : Return "Greater than"
+                        Case Languages.Arabic : Return "أكبر من"
+                        Case Languages.English : Return "Greater than"
                     End Select
                 Case RadGridStringId.FilterFunctionGreaterThanOrEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من او يساوى"
-                        Case Lang_Enum.English : Return "Greater than or equal to"
+                        Case Languages.Arabic : Return "أكبر من او يساوى"
+                        Case Languages.English : Return "Greater than or equal to"
                     End Select
                 Case RadGridStringId.FilterFunctionIsEmpty
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يحتوى على بيانات"
-                        Case Lang_Enum.English : Return "Is empty"
+                        Case Languages.Arabic : Return "لا يحتوى على بيانات"
+                        Case Languages.English : Return "Is empty"
                     End Select
                 Case RadGridStringId.FilterFunctionIsNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لم يتم استخدامه"
-                        Case Lang_Enum.English : Return "Is null"
+                        Case Languages.Arabic : Return "لم يتم استخدامه"
+                        Case Languages.English : Return "Is null"
                     End Select
                 Case RadGridStringId.FilterFunctionLessThan
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من"
-                        Case Lang_Enum.English : Return "Less than"
+                        Case Languages.Arabic : Return "أقل من"
+                        Case Languages.English : Return "Less than"
                     End Select
                 Case RadGridStringId.FilterFunctionLessThanOrEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من او يساوى"
-                        Case Lang_Enum.English : Return "Less than or equal to"
+                        Case Languages.Arabic : Return "أقل من او يساوى"
+                        Case Languages.English : Return "Less than or equal to"
                     End Select
                 Case RadGridStringId.FilterFunctionNoFilter
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "بدون أى تصفية"
-                        Case Lang_Enum.English : Return "No filter"
+                        Case Languages.Arabic : Return "بدون أى تصفية"
+                        Case Languages.English : Return "No filter"
                     End Select
                 Case RadGridStringId.FilterFunctionNotBetween
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس بين"
-                        Case Lang_Enum.English : Return "Not between"
+                        Case Languages.Arabic : Return "ليس بين"
+                        Case Languages.English : Return "Not between"
                     End Select
                 Case RadGridStringId.FilterFunctionNotEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يساوى"
-                        Case Lang_Enum.English : Return "Not equal to"
+                        Case Languages.Arabic : Return "لا يساوى"
+                        Case Languages.English : Return "Not equal to"
                     End Select
                 Case RadGridStringId.FilterFunctionNotIsEmpty
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس فارغ"
-                        Case Lang_Enum.English : Return "Is not empty"
+                        Case Languages.Arabic : Return "ليس فارغ"
+                        Case Languages.English : Return "Is not empty"
                     End Select
                 Case RadGridStringId.FilterFunctionNotIsNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تم استخدامه من قبل"
-                        Case Lang_Enum.English : Return "Is not null"
+                        Case Languages.Arabic : Return "تم استخدامه من قبل"
+                        Case Languages.English : Return "Is not null"
                     End Select
                 Case RadGridStringId.FilterFunctionStartsWith
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يبدأ بــــ"
-                        Case Lang_Enum.English : Return "Starts with"
+                        Case Languages.Arabic : Return "يبدأ بــــ"
+                        Case Languages.English : Return "Starts with"
                     End Select
                 Case "FilterFunctionsCustom"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تفصيلى"
-                        Case Lang_Enum.English : Return "Custom"
+                        Case Languages.Arabic : Return "تفصيلى"
+                        Case Languages.English : Return "Custom"
                     End Select
                 Case RadGridStringId.FilterOperatorBetween
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "فى ما بين"
-                        Case Lang_Enum.English : Return "Between"
+                        Case Languages.Arabic : Return "فى ما بين"
+                        Case Languages.English : Return "Between"
                     End Select
                 Case RadGridStringId.FilterOperatorContains
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يحتوى على"
-                        Case Lang_Enum.English : Return "Contains"
+                        Case Languages.Arabic : Return "يحتوى على"
+                        Case Languages.English : Return "Contains"
                     End Select
                 Case RadGridStringId.FilterOperatorDoesNotContain
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يحتوى على"
-                        Case Lang_Enum.English : Return "Does not contain"
+                        Case Languages.Arabic : Return "لا يحتوى على"
+                        Case Languages.English : Return "Does not contain"
                     End Select
                 Case RadGridStringId.FilterOperatorEndsWith
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ينتهى بـ"
-                        Case Lang_Enum.English : Return "Ends with"
+                        Case Languages.Arabic : Return "ينتهى بـ"
+                        Case Languages.English : Return "Ends with"
                     End Select
                 Case RadGridStringId.FilterOperatorEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يساوى"
-                        Case Lang_Enum.English : Return "Equals"
+                        Case Languages.Arabic : Return "يساوى"
+                        Case Languages.English : Return "Equals"
                     End Select
                 Case RadGridStringId.FilterOperatorGreaterThan
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من"
-                        Case Lang_Enum.English : Return "Greater than"
+                        Case Languages.Arabic : Return "أكبر من"
+                        Case Languages.English : Return "Greater than"
                     End Select
                 Case RadGridStringId.FilterOperatorGreaterThanOrEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من او يساوى"
-                        Case Lang_Enum.English : Return "Greater than or equal to"
+                        Case Languages.Arabic : Return "أكبر من او يساوى"
+                        Case Languages.English : Return "Greater than or equal to"
                     End Select
                 Case RadGridStringId.FilterOperatorIsEmpty
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يحتوى على بيانات"
-                        Case Lang_Enum.English : Return "Is empty"
+                        Case Languages.Arabic : Return "لا يحتوى على بيانات"
+                        Case Languages.English : Return "Is empty"
                     End Select
                 Case RadGridStringId.FilterOperatorIsNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لم يتم استخدامه"
-                        Case Lang_Enum.English : Return "Is null"
+                        Case Languages.Arabic : Return "لم يتم استخدامه"
+                        Case Languages.English : Return "Is null"
                     End Select
                 Case RadGridStringId.FilterOperatorLessThan
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من"
-                        Case Lang_Enum.English : Return "Less than"
+                        Case Languages.Arabic : Return "أقل من"
+                        Case Languages.English : Return "Less than"
                     End Select
                 Case RadGridStringId.FilterOperatorLessThanOrEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من او يساوى"
-                        Case Lang_Enum.English : Return "Less than or equal to"
+                        Case Languages.Arabic : Return "أقل من او يساوى"
+                        Case Languages.English : Return "Less than or equal to"
                     End Select
                 Case RadGridStringId.FilterOperatorNoFilter
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "بدون أى تصفية"
-                        Case Lang_Enum.English : Return "No filter"
+                        Case Languages.Arabic : Return "بدون أى تصفية"
+                        Case Languages.English : Return "No filter"
                     End Select
                 Case RadGridStringId.FilterOperatorNotBetween
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس بين"
-                        Case Lang_Enum.English : Return "Not between"
+                        Case Languages.Arabic : Return "ليس بين"
+                        Case Languages.English : Return "Not between"
                     End Select
                 Case RadGridStringId.FilterOperatorNotEqualTo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يساوى"
-                        Case Lang_Enum.English : Return "Not equal to"
+                        Case Languages.Arabic : Return "لا يساوى"
+                        Case Languages.English : Return "Not equal to"
                     End Select
                 Case RadGridStringId.FilterOperatorNotIsEmpty
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس فارغ"
-                        Case Lang_Enum.English : Return "Is not empty"
+                        Case Languages.Arabic : Return "ليس فارغ"
+                        Case Languages.English : Return "Is not empty"
                     End Select
                 Case RadGridStringId.FilterOperatorNotIsNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تم استخدامه من قبل"
-                        Case Lang_Enum.English : Return "Is not null"
+                        Case Languages.Arabic : Return "تم استخدامه من قبل"
+                        Case Languages.English : Return "Is not null"
                     End Select
                 Case RadGridStringId.FilterOperatorStartsWith
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يبدأ بــــ"
-                        Case Lang_Enum.English : Return "Starts with"
+                        Case Languages.Arabic : Return "يبدأ بــــ"
+                        Case Languages.English : Return "Starts with"
                     End Select
                 Case RadGridStringId.FilterOperatorIsLike
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مشابه لـ"
-                        Case Lang_Enum.English : Return "Like"
+                        Case Languages.Arabic : Return "مشابه لـ"
+                        Case Languages.English : Return "Like"
                     End Select
                 Case RadGridStringId.FilterOperatorNotIsLike
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس مشابه لـ"
-                        Case Lang_Enum.English : Return "NotLike"
+                        Case Languages.Arabic : Return "ليس مشابه لـ"
+                        Case Languages.English : Return "NotLike"
                     End Select
                 Case RadGridStringId.FilterOperatorIsContainedIn
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "محتوى داخل"
-                        Case Lang_Enum.English : Return "ContainedIn"
+                        Case Languages.Arabic : Return "محتوى داخل"
+                        Case Languages.English : Return "ContainedIn"
                     End Select
                 Case RadGridStringId.FilterOperatorNotIsContainedIn
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس محتوى داخل"
-                        Case Lang_Enum.English : Return "NotContainedIn"
+                        Case Languages.Arabic : Return "ليس محتوى داخل"
+                        Case Languages.English : Return "NotContainedIn"
                     End Select
                 Case RadGridStringId.FilterOperatorCustom
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تفصيلى"
-                        Case Lang_Enum.English : Return "Custom"
+                        Case Languages.Arabic : Return "تفصيلى"
+                        Case Languages.English : Return "Custom"
                     End Select
                 Case RadGridStringId.CustomFilterMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "فلتر تفصيلى"
-                        Case Lang_Enum.English : Return "Custom"
+                        Case Languages.Arabic : Return "فلتر تفصيلى"
+                        Case Languages.English : Return "Custom"
                     End Select
 
                 Case RadGridStringId.CustomFilterDialogCaption
                     Select Case Lang
                         ' The {0} placeholder must survive in each language, since the dialog
                         ' fills it in.
-                        Case Lang_Enum.Arabic : Return "شاشة فلتر تصفية[{0}]"
-                        Case Lang_Enum.English : Return "RadGridView Filter Dialog [{0}]"
+                        Case Languages.Arabic : Return "شاشة فلتر تصفية[{0}]"
+                        Case Languages.English : Return "RadGridView Filter Dialog [{0}]"
                     End Select
                 Case RadGridStringId.CustomFilterDialogLabel
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مشاهدة النتائج فى : "
-                        Case Lang_Enum.English : Return "Show rows where:"
+                        Case Languages.Arabic : Return "مشاهدة النتائج فى : "
+                        Case Languages.English : Return "Show rows where:"
                     End Select
                 Case RadGridStringId.CustomFilterDialogRbAnd
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "و أيضاً"
-                        Case Lang_Enum.English : Return "And"
+                        Case Languages.Arabic : Return "و أيضاً"
+                        Case Languages.English : Return "And"
                     End Select
                 Case RadGridStringId.CustomFilterDialogRbOr
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أو"
-                        Case Lang_Enum.English : Return "Or"
+                        Case Languages.Arabic : Return "أو"
+                        Case Languages.English : Return "Or"
                     End Select
                 Case RadGridStringId.CustomFilterDialogBtnOk
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "موافق"
-                        Case Lang_Enum.English : Return "OK"
+                        Case Languages.Arabic : Return "موافق"
+                        Case Languages.English : Return "OK"
                     End Select
                 Case RadGridStringId.CustomFilterDialogBtnCancel
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء"
-                        Case Lang_Enum.English : Return "Cancel"
+                        Case Languages.Arabic : Return "إلغاء"
+                        Case Languages.English : Return "Cancel"
                     End Select
                 Case RadGridStringId.CustomFilterDialogCheckBoxNot
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس"
-                        Case Lang_Enum.English : Return "Not"
+                        Case Languages.Arabic : Return "ليس"
+                        Case Languages.English : Return "Not"
                     End Select
                 Case RadGridStringId.CustomFilterDialogTrue
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "صحيح"
-                        Case Lang_Enum.English : Return "True"
+                        Case Languages.Arabic : Return "صحيح"
+                        Case Languages.English : Return "True"
                     End Select
                 Case RadGridStringId.CustomFilterDialogFalse
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "غير صحيح"
-                        Case Lang_Enum.English : Return "False"
+                        Case Languages.Arabic : Return "غير صحيح"
+                        Case Languages.English : Return "False"
                     End Select
 
                 Case RadGridStringId.FilterMenuAvailableFilters
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "الفلاتر المتاحة"
-                        Case Lang_Enum.English : Return "Available Filters"
+                        Case Languages.Arabic : Return "الفلاتر المتاحة"
+                        Case Languages.English : Return "Available Filters"
                     End Select
                 Case RadGridStringId.FilterMenuSearchBoxText
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "بحث"
-                        Case Lang_Enum.English : Return "Search..."
+                        Case Languages.Arabic : Return "بحث"
+                        Case Languages.English : Return "Search..."
                     End Select
                 Case RadGridStringId.FilterMenuClearFilters
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء كل الفلاتر"
-                        Case Lang_Enum.English : Return "Clear Filter"
+                        Case Languages.Arabic : Return "إلغاء كل الفلاتر"
+                        Case Languages.English : Return "Clear Filter"
                     End Select
                 Case RadGridStringId.FilterMenuButtonOK
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "موافق"
-                        Case Lang_Enum.English : Return "OK"
+                        Case Languages.Arabic : Return "موافق"
+                        Case Languages.English : Return "OK"
                     End Select
                 Case RadGridStringId.FilterMenuButtonCancel
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء"
-                        Case Lang_Enum.English : Return "Cancel"
+                        Case Languages.Arabic : Return "إلغاء"
+                        Case Languages.English : Return "Cancel"
                     End Select
                 Case RadGridStringId.FilterMenuSelectionAll
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "الكل"
-                        Case Lang_Enum.English : Return "All"
+                        Case Languages.Arabic : Return "الكل"
+                        Case Languages.English : Return "All"
                     End Select
                 Case RadGridStringId.FilterMenuSelectionAllSearched
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "كل نتائج البحث"
-                        Case Lang_Enum.English : Return "All Search Result"
+                        Case Languages.Arabic : Return "كل نتائج البحث"
+                        Case Languages.English : Return "All Search Result"
                     End Select
                 Case RadGridStringId.FilterMenuSelectionNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "غير مستخدم من قبل"
-                        Case Lang_Enum.English : Return "Null"
+                        Case Languages.Arabic : Return "غير مستخدم من قبل"
+                        Case Languages.English : Return "Null"
                     End Select
                 Case RadGridStringId.FilterMenuSelectionNotNull
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تم إستخدامه من قبل"
-                        Case Lang_Enum.English : Return "Not Null"
+                        Case Languages.Arabic : Return "تم إستخدامه من قبل"
+                        Case Languages.English : Return "Not Null"
                     End Select
                 Case RadGridStringId.FilterLogicalOperatorAnd
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "وأيضاً"
-                        Case Lang_Enum.English : Return "AND"
+                        Case Languages.Arabic : Return "وأيضاً"
+                        Case Languages.English : Return "AND"
                     End Select
                 Case RadGridStringId.FilterLogicalOperatorOr
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أو"
-                        Case Lang_Enum.English : Return "OR"
+                        Case Languages.Arabic : Return "أو"
+                        Case Languages.English : Return "OR"
                     End Select
                 Case RadGridStringId.FilterCompositeNotOperator
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس"
-                        Case Lang_Enum.English : Return "NOT"
+                        Case Languages.Arabic : Return "ليس"
+                        Case Languages.English : Return "NOT"
                     End Select
 
                     '*Context Menu *
 
                 Case RadGridStringId.DeleteRowMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "حذف"
-                        Case Lang_Enum.English : Return "Delete Row"
+                        Case Languages.Arabic : Return "حذف"
+                        Case Languages.English : Return "Delete Row"
                     End Select
                 Case RadGridStringId.SortAscendingMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ترتيب تصاعدى"
-                        Case Lang_Enum.English : Return "Sort Ascending"
+                        Case Languages.Arabic : Return "ترتيب تصاعدى"
+                        Case Languages.English : Return "Sort Ascending"
                     End Select
                 Case RadGridStringId.SortDescendingMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ترتيب تنازلى"
-                        Case Lang_Enum.English : Return "Sort Descending"
+                        Case Languages.Arabic : Return "ترتيب تنازلى"
+                        Case Languages.English : Return "Sort Descending"
                     End Select
                 Case RadGridStringId.ClearSortingMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء الترتيب"
-                        Case Lang_Enum.English : Return "Clear Sorting"
+                        Case Languages.Arabic : Return "إلغاء الترتيب"
+                        Case Languages.English : Return "Clear Sorting"
                     End Select
                 Case RadGridStringId.ConditionalFormattingMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تنسيق بشروط خاصة"
-                        Case Lang_Enum.English : Return "Conditional Formatting"
+                        Case Languages.Arabic : Return "تنسيق بشروط خاصة"
+                        Case Languages.English : Return "Conditional Formatting"
                     End Select
                 Case RadGridStringId.GroupByThisColumnMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تكوين مجموعات بناء على هذا العامود"
-                        Case Lang_Enum.English : Return "Group by this column"
+                        Case Languages.Arabic : Return "تكوين مجموعات بناء على هذا العامود"
+                        Case Languages.English : Return "Group by this column"
                     End Select
                 Case RadGridStringId.UngroupThisColumn
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء المجموعات المكونة على هذا العامود"
-                        Case Lang_Enum.English : Return "Ungroup this column"
+                        Case Languages.Arabic : Return "إلغاء المجموعات المكونة على هذا العامود"
+                        Case Languages.English : Return "Ungroup this column"
                     End Select
                 Case RadGridStringId.ColumnChooserMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إختيار الأعمدة"
-                        Case Lang_Enum.English : Return "Column Chooser"
+                        Case Languages.Arabic : Return "إختيار الأعمدة"
+                        Case Languages.English : Return "Column Chooser"
                     End Select
                 Case RadGridStringId.HideMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إخفاء العامود"
-                        Case Lang_Enum.English : Return "Hide Column"
+                        Case Languages.Arabic : Return "إخفاء العامود"
+                        Case Languages.English : Return "Hide Column"
                     End Select
                 Case RadGridStringId.UnpinMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تثبيت العامود"
-                        Case Lang_Enum.English : Return "Unpin Column"
+                        Case Languages.Arabic : Return "تثبيت العامود"
+                        Case Languages.English : Return "Unpin Column"
                     End Select
                 Case RadGridStringId.UnpinRowMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء تثبيت العامود"
-                        Case Lang_Enum.English : Return "Unpin Row"
+                        Case Languages.Arabic : Return "إلغاء تثبيت العامود"
+                        Case Languages.English : Return "Unpin Row"
                     End Select
                 Case RadGridStringId.PinMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مكان التثبيت"
-                        Case Lang_Enum.English : Return "Pinned state"
+                        Case Languages.Arabic : Return "مكان التثبيت"
+                        Case Languages.English : Return "Pinned state"
                     End Select
                 Case RadGridStringId.PinAtLeftMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تثبيت أقصى اليسار"
-                        Case Lang_Enum.English : Return "Pin at left"
+                        Case Languages.Arabic : Return "تثبيت أقصى اليسار"
+                        Case Languages.English : Return "Pin at left"
                     End Select
                 Case RadGridStringId.PinAtRightMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تثبيت العامود أقصى اليمين"
-                        Case Lang_Enum.English : Return "Pin at right"
+                        Case Languages.Arabic : Return "تثبيت العامود أقصى اليمين"
+                        Case Languages.English : Return "Pin at right"
                     End Select
                 Case RadGridStringId.PinAtBottomMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تثبيت بالأسفل"
-                        Case Lang_Enum.English : Return "Pin at bottom"
+                        Case Languages.Arabic : Return "تثبيت بالأسفل"
+                        Case Languages.English : Return "Pin at bottom"
                     End Select
                 Case RadGridStringId.PinAtTopMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تثبيت بالأعلى"
-                        Case Lang_Enum.English : Return "Pin at top"
+                        Case Languages.Arabic : Return "تثبيت بالأعلى"
+                        Case Languages.English : Return "Pin at top"
                     End Select
                 Case RadGridStringId.BestFitMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ضبط الأعمدة بأفضل شكل"
-                        Case Lang_Enum.English : Return "Best Fit"
+                        Case Languages.Arabic : Return "ضبط الأعمدة بأفضل شكل"
+                        Case Languages.English : Return "Best Fit"
                     End Select
                 Case RadGridStringId.PasteMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لصق"
-                        Case Lang_Enum.English : Return "Paste"
+                        Case Languages.Arabic : Return "لصق"
+                        Case Languages.English : Return "Paste"
                     End Select
                 Case RadGridStringId.EditMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تعديل"
-                        Case Lang_Enum.English : Return "Edit"
+                        Case Languages.Arabic : Return "تعديل"
+                        Case Languages.English : Return "Edit"
                     End Select
                 Case RadGridStringId.ClearValueMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "حذف القيمة"
-                        Case Lang_Enum.English : Return "Clear Value"
+                        Case Languages.Arabic : Return "حذف القيمة"
+                        Case Languages.English : Return "Clear Value"
                     End Select
                 Case RadGridStringId.CopyMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "نسخ"
-                        Case Lang_Enum.English : Return "Copy"
+                        Case Languages.Arabic : Return "نسخ"
+                        Case Languages.English : Return "Copy"
                     End Select
                 Case RadGridStringId.AddNewRowString
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إضغط هنا لإضافة صف جديد"
-                        Case Lang_Enum.English : Return "Click here to add a new row"
+                        Case Languages.Arabic : Return "إضغط هنا لإضافة صف جديد"
+                        Case Languages.English : Return "Click here to add a new row"
                     End Select
                     ' Conditional Formatting 
                 Case RadGridStringId.ConditionalFormattingCaption
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إدارة قواعد التنسيق المشروط"
-                        Case Lang_Enum.English : Return "Conditional Formatting Rules Manager"
+                        Case Languages.Arabic : Return "إدارة قواعد التنسيق المشروط"
+                        Case Languages.English : Return "Conditional Formatting Rules Manager"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblColumn
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "قم بتنسيق الخلايا ذات"
-                        Case Lang_Enum.English : Return "Format only cells with"
+                        Case Languages.Arabic : Return "قم بتنسيق الخلايا ذات"
+                        Case Languages.English : Return "Format only cells with"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblName
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إسم القاعدة"
-                        Case Lang_Enum.English : Return "Rule name"
+                        Case Languages.Arabic : Return "إسم القاعدة"
+                        Case Languages.English : Return "Rule name"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblType
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "قيمة الخلية"
-                        Case Lang_Enum.English : Return "Cell value"
+                        Case Languages.Arabic : Return "قيمة الخلية"
+                        Case Languages.English : Return "Cell value"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblValue1
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "قيمة 1"
-                        Case Lang_Enum.English : Return "Value 1"
+                        Case Languages.Arabic : Return "قيمة 1"
+                        Case Languages.English : Return "Value 1"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblValue2
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "قيمة 2"
-                        Case Lang_Enum.English : Return "Value 2"
+                        Case Languages.Arabic : Return "قيمة 2"
+                        Case Languages.English : Return "Value 2"
                     End Select
                 Case RadGridStringId.ConditionalFormattingGrpConditions
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "القواعد"
-                        Case Lang_Enum.English : Return "Rules"
+                        Case Languages.Arabic : Return "القواعد"
+                        Case Languages.English : Return "Rules"
                     End Select
                 Case RadGridStringId.ConditionalFormattingGrpProperties
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إعدادات القاعدة"
-                        Case Lang_Enum.English : Return "Rule Properties"
+                        Case Languages.Arabic : Return "إعدادات القاعدة"
+                        Case Languages.English : Return "Rule Properties"
                     End Select
                 Case RadGridStringId.ConditionalFormattingChkApplyToRow
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تنفيذ التنسيق على الصف بأكمله"
-                        Case Lang_Enum.English : Return "Apply this formatting to entire row"
+                        Case Languages.Arabic : Return "تنفيذ التنسيق على الصف بأكمله"
+                        Case Languages.English : Return "Apply this formatting to entire row"
                     End Select
                 Case RadGridStringId.ConditionalFormattingChkApplyOnSelectedRows
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تنفيذ هذة القاعدة فى حالة لإختيار الصف"
-                        Case Lang_Enum.English : Return "Apply this formatting if the row is selected"
+                        Case Languages.Arabic : Return "تنفيذ هذة القاعدة فى حالة لإختيار الصف"
+                        Case Languages.English : Return "Apply this formatting if the row is selected"
                     End Select
                 Case RadGridStringId.ConditionalFormattingBtnAdd
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إضافة قاعدة تنسيق جديدة"
-                        Case Lang_Enum.English : Return "Add new rule"
+                        Case Languages.Arabic : Return "إضافة قاعدة تنسيق جديدة"
+                        Case Languages.English : Return "Add new rule"
                     End Select
                 Case RadGridStringId.ConditionalFormattingBtnRemove
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "حذف"
-                        Case Lang_Enum.English : Return "Remove"
+                        Case Languages.Arabic : Return "حذف"
+                        Case Languages.English : Return "Remove"
                     End Select
                 Case RadGridStringId.ConditionalFormattingBtnOK
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "موافق"
-                        Case Lang_Enum.English : Return "OK"
+                        Case Languages.Arabic : Return "موافق"
+                        Case Languages.English : Return "OK"
                     End Select
                 Case RadGridStringId.ConditionalFormattingBtnCancel
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء"
-                        Case Lang_Enum.English : Return "Cancel"
+                        Case Languages.Arabic : Return "إلغاء"
+                        Case Languages.English : Return "Cancel"
                     End Select
                 Case RadGridStringId.ConditionalFormattingBtnApply
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تطبيق"
-                        Case Lang_Enum.English : Return "Apply"
+                        Case Languages.Arabic : Return "تطبيق"
+                        Case Languages.English : Return "Apply"
                     End Select
                 ' From here the Case keys are literal phrases, not RadGridStringId members. These
                 ' texts are returned only when the grid asks with exactly the same string.
                 Case "Rule applies on:"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تطبيق القاعدة على"
-                        Case Lang_Enum.English : Return "Rule applies to"
+                        Case Languages.Arabic : Return "تطبيق القاعدة على"
+                        Case Languages.English : Return "Rule applies to"
                     End Select
                 Case "[Choose one]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "برجاء إختيار واحد"
-                        Case Lang_Enum.English : Return "[Choose one]"
+                        Case Languages.Arabic : Return "برجاء إختيار واحد"
+                        Case Languages.English : Return "[Choose one]"
                     End Select
                 ' The bracketed tokens are copied unchanged into the Arabic text, and they must
                 ' stay that way in every language.
                 Case "equals to [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مساوى لـ [Value1]"
-                        Case Lang_Enum.English : Return "equals to [Value1]"
+                        Case Languages.Arabic : Return "مساوى لـ [Value1]"
+                        Case Languages.English : Return "equals to [Value1]"
                     End Select
                 Case "is not equal to [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "غير مساوى لـ [Value1]"
-                        Case Lang_Enum.English : Return "is not equal to [Value1]"
+                        Case Languages.Arabic : Return "غير مساوى لـ [Value1]"
+                        Case Languages.English : Return "is not equal to [Value1]"
                     End Select
                 Case "starts with [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يبدأ بـ [Value1]"
-                        Case Lang_Enum.English : Return "starts with [Value1]"
+                        Case Languages.Arabic : Return "يبدأ بـ [Value1]"
+                        Case Languages.English : Return "starts with [Value1]"
                     End Select
                 Case "ends with [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ينتهى بـ[Value1]"
-                        Case Lang_Enum.English : Return "ends with [Value1]"
+                        Case Languages.Arabic : Return "ينتهى بـ[Value1]"
+                        Case Languages.English : Return "ends with [Value1]"
                     End Select
                 Case "contains [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يحتوى على [Value1]"
-                        Case Lang_Enum.English : Return "contains [Value1]"
+                        Case Languages.Arabic : Return "يحتوى على [Value1]"
+                        Case Languages.English : Return "contains [Value1]"
                     End Select
                 Case "does not contain [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يحتوى على [Value1]"
-                        Case Lang_Enum.English : Return "does not contain [Value1]"
+                        Case Languages.Arabic : Return "لا يحتوى على [Value1]"
+                        Case Languages.English : Return "does not contain [Value1]"
                     End Select
                 Case "is greater than [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من [Value1]"
-                        Case Lang_Enum.English : Return "is greater than [Value1]"
+                        Case Languages.Arabic : Return "أكبر من [Value1]"
+                        Case Languages.English : Return "is greater than [Value1]"
                     End Select
                 Case "is greater than or equal [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من أو يساوى [Value1]"
-                        Case Lang_Enum.English : Return "is greater than or equal [Value1]"
+                        Case Languages.Arabic : Return "أكبر من أو يساوى [Value1]"
+                        Case Languages.English : Return "is greater than or equal [Value1]"
                     End Select
                 Case "is less than [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من [Value1]"
-                        Case Lang_Enum.English : Return "is less than [Value1]"
+                        Case Languages.Arabic : Return "أقل من [Value1]"
+                        Case Languages.English : Return "is less than [Value1]"
                     End Select
                 Case "is less than or equal to [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من أو يساوى [Value1]"
-                        Case Lang_Enum.English : Return "is less than or equal to [Value1]"
+                        Case Languages.Arabic : Return "أقل من أو يساوى [Value1]"
+                        Case Languages.English : Return "is less than or equal to [Value1]"
                     End Select
                 Case "is between [Value1] and [Value2]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "فى ما بين [Value1] and [Value2]"
-                        Case Lang_Enum.English : Return "is between [Value1] and [Value2]"
+                        Case Languages.Arabic : Return "فى ما بين [Value1] and [Value2]"
+                        Case Languages.English : Return "is between [Value1] and [Value2]"
                     End Select
                 Case "is not between [Value1] and [Value1]"
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ليس فى ما بين [Value1] and [Value2]"
-                        Case Lang_Enum.English : Return "is not between [Value1] and [Value1]"
+                        Case Languages.Arabic : Return "ليس فى ما بين [Value1] and [Value2]"
+                        Case Languages.English : Return "is not between [Value1] and [Value1]"
                     End Select
                 Case RadGridStringId.ConditionalFormattingLblFormat
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تنسيق"
-                        Case Lang_Enum.English : Return "Format"
+                        Case Languages.Arabic : Return "تنسيق"
+                        Case Languages.English : Return "Format"
                     End Select
 
                 'CONTEXT MENU ITEMS
                 ' ColumnChooser Form
                 Case RadGridStringId.ColumnChooserFormCaption
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إختيار الأعمدة"
-                        Case Lang_Enum.English : Return "Column Chooser"
+                        Case Languages.Arabic : Return "إختيار الأعمدة"
+                        Case Languages.English : Return "Column Chooser"
                     End Select
                 Case RadGridStringId.ColumnChooserFormMessage
                     Select Case Lang
                         ' vbLf splits the message into lines; the Arabic text has one break and
                         ' the English two.
-                        Case Lang_Enum.Arabic : Return "أسحب رأس عامود من الجدول" & vbLf & " لإزالته من المشاهدة"
-                        Case Lang_Enum.English : Return "Drag a column header from the" & vbLf & "grid here to remove it from" & vbLf & "the current view."
+                        Case Languages.Arabic : Return "أسحب رأس عامود من الجدول" & vbLf & " لإزالته من المشاهدة"
+                        Case Languages.English : Return "Drag a column header from the" & vbLf & "grid here to remove it from" & vbLf & "the current view."
                     End Select
 
                     ' Grouping Panel 
                 Case RadGridStringId.GroupingPanelDefaultMessage
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إسحب عامود هنا لتكوين مجموعات بناء على قيم الخلايا به"
-                        Case Lang_Enum.English : Return "Drag a column here to group by this column."
+                        Case Languages.Arabic : Return "إسحب عامود هنا لتكوين مجموعات بناء على قيم الخلايا به"
+                        Case Languages.English : Return "Drag a column here to group by this column."
                     End Select
                 Case RadGridStringId.GroupingPanelHeader
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "تجميع البيانات بـ :"
-                        Case Lang_Enum.English : Return "Group by:"
+                        Case Languages.Arabic : Return "تجميع البيانات بـ :"
+                        Case Languages.English : Return "Group by:"
                     End Select
 
                 Case RadGridStringId.NoDataText
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يوجد بيانات لعرضها"
-                        Case Lang_Enum.English : Return "No data to display"
+                        Case Languages.Arabic : Return "لا يوجد بيانات لعرضها"
+                        Case Languages.English : Return "No data to display"
                     End Select
 
                 Case RadGridStringId.CompositeFilterFormErrorCaption
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "خطأ بالتصفية"
-                        Case Lang_Enum.English : Return "Filter Error"
+                        Case Languages.Arabic : Return "خطأ بالتصفية"
+                        Case Languages.English : Return "Filter Error"
                     End Select
 
                     ' Context Menu for Expression Column
                 Case RadGridStringId.ExpressionMenuItem
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "التعبير"
-                        Case Lang_Enum.English : Return "Expression"
+                        Case Languages.Arabic : Return "التعبير"
+                        Case Languages.English : Return "Expression"
                     End Select
 
                     ' Expression Form
                 Case RadGridStringId.ExpressionFormTitle
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "بناء التعبيرات"
-                        Case Lang_Enum.English : Return "Expression Builder"
+                        Case Languages.Arabic : Return "بناء التعبيرات"
+                        Case Languages.English : Return "Expression Builder"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctions
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "وظائف"
-                        Case Lang_Enum.English : Return "Functions"
+                        Case Languages.Arabic : Return "وظائف"
+                        Case Languages.English : Return "Functions"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsText
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "نصوص"
-                        Case Lang_Enum.English : Return "Text"
+                        Case Languages.Arabic : Return "نصوص"
+                        Case Languages.English : Return "Text"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsAggregate
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ملخص"
-                        Case Lang_Enum.English : Return "Aggregate"
+                        Case Languages.Arabic : Return "ملخص"
+                        Case Languages.English : Return "Aggregate"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsDateTime
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "وقت / تاريخ"
-                        Case Lang_Enum.English : Return "Date-Time"
+                        Case Languages.Arabic : Return "وقت / تاريخ"
+                        Case Languages.English : Return "Date-Time"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsLogical
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "منطقى"
-                        Case Lang_Enum.English : Return "Logical"
+                        Case Languages.Arabic : Return "منطقى"
+                        Case Languages.English : Return "Logical"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsMath
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "رياضى"
-                        Case Lang_Enum.English : Return "Math"
+                        Case Languages.Arabic : Return "رياضى"
+                        Case Languages.English : Return "Math"
                     End Select
                 Case RadGridStringId.ExpressionFormFunctionsOther
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أخرى"
-                        Case Lang_Enum.English : Return "Other"
+                        Case Languages.Arabic : Return "أخرى"
+                        Case Languages.English : Return "Other"
                     End Select
                 Case RadGridStringId.ExpressionFormOperators
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "معاملات"
-                        Case Lang_Enum.English : Return "Operators"
+                        Case Languages.Arabic : Return "معاملات"
+                        Case Languages.English : Return "Operators"
                     End Select
                 Case RadGridStringId.ExpressionFormConstants
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "ثوابت"
-                        Case Lang_Enum.English : Return "Constants"
+                        Case Languages.Arabic : Return "ثوابت"
+                        Case Languages.English : Return "Constants"
                     End Select
                 Case RadGridStringId.ExpressionFormFields
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "حقول"
-                        Case Lang_Enum.English : Return "Fields"
+                        Case Languages.Arabic : Return "حقول"
+                        Case Languages.English : Return "Fields"
                     End Select
                 Case RadGridStringId.ExpressionFormDescription
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "وصف"
-                        Case Lang_Enum.English : Return "Description"
+                        Case Languages.Arabic : Return "وصف"
+                        Case Languages.English : Return "Description"
                     End Select
                 Case RadGridStringId.ExpressionFormResultPreview
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مشاهدة النتائج"
-                        Case Lang_Enum.English : Return "Result preview"
+                        Case Languages.Arabic : Return "مشاهدة النتائج"
+                        Case Languages.English : Return "Result preview"
                     End Select
 
                 Case RadGridStringId.ExpressionFormTooltipPlus
                     Select Case Lang
                         ' The Arabic tooltips for the arithmetic operators are the symbols
                         ' themselves.
-                        Case Lang_Enum.Arabic : Return "+"
-                        Case Lang_Enum.English : Return "Plus"
+                        Case Languages.Arabic : Return "+"
+                        Case Languages.English : Return "Plus"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipMinus
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "-"
-                        Case Lang_Enum.English : Return "Minus"
+                        Case Languages.Arabic : Return "-"
+                        Case Languages.English : Return "Minus"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipMultiply
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "×"
-                        Case Lang_Enum.English : Return "Multiply"
+                        Case Languages.Arabic : Return "×"
+                        Case Languages.English : Return "Multiply"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipDivide
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "/"
-                        Case Lang_Enum.English : Return "Divide"
+                        Case Languages.Arabic : Return "/"
+                        Case Languages.English : Return "Divide"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipModulo
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "مودولو"
-                        Case Lang_Enum.English : Return "Modulo"
+                        Case Languages.Arabic : Return "مودولو"
+                        Case Languages.English : Return "Modulo"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipEqual
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "يساوى"
-                        Case Lang_Enum.English : Return "Equal"
+                        Case Languages.Arabic : Return "يساوى"
+                        Case Languages.English : Return "Equal"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipNotEqual
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "لا يساوى"
-                        Case Lang_Enum.English : Return "Not Equal"
+                        Case Languages.Arabic : Return "لا يساوى"
+                        Case Languages.English : Return "Not Equal"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipLess
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل"
-                        Case Lang_Enum.English : Return "Less"
+                        Case Languages.Arabic : Return "أقل"
+                        Case Languages.English : Return "Less"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipLessOrEqual
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أقل من أو يساوى"
-                        Case Lang_Enum.English : Return "Less Or Equal"
+                        Case Languages.Arabic : Return "أقل من أو يساوى"
+                        Case Languages.English : Return "Less Or Equal"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipGreaterOrEqual
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من او يساوى"
-                        Case Lang_Enum.English : Return "Greater Or Equal"
+                        Case Languages.Arabic : Return "أكبر من او يساوى"
+                        Case Languages.English : Return "Greater Or Equal"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipGreater
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "أكبر من"
-                        Case Lang_Enum.English : Return "Greater"
+                        Case Languages.Arabic : Return "أكبر من"
+                        Case Languages.English : Return "Greater"
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipAnd
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return " معامل منطقى ""و"""
-                        Case Lang_Enum.English : Return "Logical ""AND"""
+                        Case Languages.Arabic : Return " معامل منطقى ""و"""
+                        Case Languages.English : Return "Logical ""AND"""
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipOr
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return " معامل منطقى ""أو"""
-                        Case Lang_Enum.English : Return "Logical ""OR"""
+                        Case Languages.Arabic : Return " معامل منطقى ""أو"""
+                        Case Languages.English : Return "Logical ""OR"""
                     End Select
                 Case RadGridStringId.ExpressionFormTooltipNot
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return " معامل منطقى ""ليس"""
-                        Case Lang_Enum.English : Return "Logical ""NOT"""
+                        Case Languages.Arabic : Return " معامل منطقى ""ليس"""
+                        Case Languages.English : Return "Logical ""NOT"""
                     End Select
                 Case RadGridStringId.ExpressionFormAndButton
                     ' These three buttons get empty text in both languages, without checking Lang.
@@ -1300,13 +1300,13 @@ Public Module TelerikSharedCode_WinFormsControls
                     Return String.Empty
                 Case RadGridStringId.ExpressionFormOKButton
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "موافق"
-                        Case Lang_Enum.English : Return "OK"
+                        Case Languages.Arabic : Return "موافق"
+                        Case Languages.English : Return "OK"
                     End Select
                 Case RadGridStringId.ExpressionFormCancelButton
                     Select Case Lang
-                        Case Lang_Enum.Arabic : Return "إلغاء"
-                        Case Lang_Enum.English : Return "Cancel"
+                        Case Languages.Arabic : Return "إلغاء"
+                        Case Languages.English : Return "Cancel"
                     End Select
             End Select
 
