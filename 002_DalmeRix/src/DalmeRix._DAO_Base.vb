@@ -143,8 +143,7 @@ Public Class ZallevexDAO_Base
     End Function
 
     Public Shared Sub LogError(ByVal ExceptionStr As Exception, ByVal LocationStr As String)
-        Dim ErrTxt As String = ExceptionStr.ToString & " :: @" & LocationStr
-        Zallevex_Library_Variables_and_Routines.LogError(ErrTxt)
+        Zallevex_Library_Variables_and_Routines.LogError(ExceptionStr.ToString & " :: @" & LocationStr)
     End Sub
 
 

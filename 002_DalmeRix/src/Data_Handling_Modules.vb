@@ -109,8 +109,7 @@ Public Module Data_Handling_Modules
             ' Uses only the first selected line. The grid must be bound so that its items are
             ' DataRowViews. No selection, or the new-row placeholder, ends in the catch and
             ' returns Nothing.
-            Dim Dr As DataRow = CType(_GRD.Rows.Item(_GRD.SelectedRows(0).Index).DataBoundItem, DataRowView).Row
-            Return Dr
+            Return CType(_GRD.Rows.Item(_GRD.SelectedRows(0).Index).DataBoundItem, DataRowView).Row
         Catch ex As Exception
             LogError(ex.ToString & " ::@dalmerix.Data_Handling_Modules. GetSelectedDatarow(ByRef _GRD As DataGridView)")
             Return Nothing

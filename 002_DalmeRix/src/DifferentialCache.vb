@@ -156,8 +156,7 @@ Public Class DifferentialCache
                 Case EnumEncryptionMethod.ZallevexDatasetEncryptor
                     ' The encryptor is given the DataSet that owns the table. DataSet is
                     ' Nothing for a table that is not held in one.
-                    Dim DS As DataSet = Tablex.DataSet
-                    ZallevexEncryptor.EncryptDataSetToFile(DS, GetDataFileName)
+                    ZallevexEncryptor.EncryptDataSetToFile(Tablex.DataSet, GetDataFileName)
             End Select
 
         Catch ex As Exception
@@ -207,8 +206,7 @@ Public Class DifferentialCache
                 Case EnumEncryptionMethod.No_Encryption
                     Tablex.WriteXml(GetDataFileName, XmlWriteMode.WriteSchema, True)
                 Case EnumEncryptionMethod.ZallevexDatasetEncryptor
-                    Dim DS As DataSet = Tablex.DataSet
-                    ZallevexEncryptor.EncryptDataSetToFile(DS, GetDataFileName)
+                    ZallevexEncryptor.EncryptDataSetToFile(Tablex.DataSet, GetDataFileName)
             End Select
             ' The key is stored only after the merged file has been written. If merging or
             ' saving throws, the key is not advanced and the next load asks for the same

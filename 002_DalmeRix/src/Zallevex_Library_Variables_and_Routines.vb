@@ -286,8 +286,7 @@ Public Module Zallevex_Library_Variables_and_Routines
 #Region " Controls Values "
 
     Public Function GetNewFontsize(ByVal OriginalFont As Font, ByVal NewSize As Single) As Font
-        Dim NewFont As New Font(OriginalFont.FontFamily, NewSize, OriginalFont.Style)
-        Return NewFont
+        Return New Font(OriginalFont.FontFamily, NewSize, OriginalFont.Style)
     End Function
 
     Public Function GetDatesAndItemfromUser(Optional ByVal Datax As DataTable = Nothing _
@@ -1261,8 +1260,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         Dim ds As New DataSet
         ds.Tables.Add(tbl.Copy)
         Dim UTBL As New UTBL(ds)
-        Dim Dt As DataTable = UTBL.SelectDistinct("", tbl, columnname)
-        Return Dt
+        Return UTBL.SelectDistinct("", tbl, columnname)
     End Function
 
 #Region " DataSet Objects "
@@ -1332,8 +1330,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         HTML_ = HTML_.Replace("<br>", Environment.NewLine).Replace("<br/>", Environment.NewLine) _
                      .Replace("<br />", Environment.NewLine).Replace("&amp;", "&")
         Dim regex As New Regex("(<.*?>\s*)+", RegexOptions.Singleline)
-        Dim Cleaned As String = regex.Replace(HTML_, " ").Trim()
-        Return Cleaned
+        Return regex.Replace(HTML_, " ").Trim()
     End Function
 
 #End Region

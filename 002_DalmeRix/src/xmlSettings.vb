@@ -28,13 +28,11 @@ Public Module xmlSettings
                     reader.Close()
                 End Using
             Catch ex As Exception
-                Dim errors As String = ex.ToString
-                LogError(errors)
+                LogError(ex.ToString)
                 Return ""
             End Try
         Else
-            Dim errors As String = "XML File Not Found: " & FileName
-            LogError(errors)
+            LogError("XML File Not Found: " & FileName)
         End If
         Return value
     End Function
@@ -87,8 +85,7 @@ Public Module xmlSettings
             'then save them
             ds.WriteXml(FileName, XmlWriteMode.WriteSchema)
         Catch ex As Exception
-            Dim errors As String = "DalmeRix: WriteXML : Details= " & ex.ToString
-            LogError(errors)
+            LogError("DalmeRix: WriteXML : Details= " & ex.ToString)
         End Try
     End Sub
 
