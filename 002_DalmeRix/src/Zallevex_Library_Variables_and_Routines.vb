@@ -79,13 +79,13 @@ Public Module Zallevex_Library_Variables_and_Routines
     Public Sub Connerror(Optional ByVal _Msg As String = "")
         Select Case Lang
             Case Languages.Arabic
-                If _Msg.Trim.ToString.Length = 0 Then
+                If _Msg.Trim.Length = 0 Then
                     Msg("لم يتم التمكن من الوصول للبيانات المطلوبة . . . ", "", Nothing, True)
                 Else
                     Msg(_Msg, "", Nothing, True)
                 End If
             Case Else
-                If _Msg.Trim.ToString.Trim.Length = 0 Then
+                If _Msg.Trim.Length = 0 Then
                     MsgBox("Unable to Access Data, Possible Cause: Bad Connection with the Server", MsgBoxStyle.Critical)
                 Else
                     MsgBox(_Msg, MsgBoxStyle.Critical)
@@ -679,7 +679,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         ' ----------------------------------------------------------------------------------------
         ' 12/18/2007
         ' ----------------------------------------------------------------------------------------
-        Return CInt(DateDiff("d", CDate(New DateTime(2000, 1, 1)), datex.ToShortDateString))
+        Return CInt(DateDiff("d", New DateTime(2000, 1, 1), datex.ToShortDateString))
     End Function
     ' -------------------------------------------------------------------------------------------
     Public Function getdate(ByVal datex As Integer) As Date
@@ -1143,7 +1143,7 @@ Public Module Zallevex_Library_Variables_and_Routines
 
         If IsNothing(EmailsList) Then EmailsList = New List(Of String)
 
-        If RepObject.DocumentName.ToString.Length = 0 Then
+        If RepObject.DocumentName.Length = 0 Then
             Try
                 RepObject.DocumentName = RepTitle.Replace(":", " ").Replace("\", ".").Replace("/", ".").Replace("*", " ").Replace("?", " ").Replace("؟", " ").Replace("<", " ").Replace(">", " ").Replace("|", " ").Replace("""", " ").Replace(Environment.NewLine, " ")
             Catch ex As Exception
@@ -1186,7 +1186,7 @@ Public Module Zallevex_Library_Variables_and_Routines
 
         If IsNothing(EmailsList) Then EmailsList = New List(Of String)
 
-        If RepObject.DocumentName.ToString.Length = 0 Then
+        If RepObject.DocumentName.Length = 0 Then
             Try
                 RepObject.DocumentName = RepTitle.Replace(":", " ").Replace("\", ".").Replace("/", ".").Replace("*", " ").Replace("?", " ").Replace("؟", " ").Replace("<", " ").Replace(">", " ").Replace("|", " ").Replace("""", " ").Replace(Environment.NewLine, " ")
             Catch ex As Exception
@@ -1694,7 +1694,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                 sw.WriteLine("            <ss:Row ss:StyleID=""1"">")
                 For i As Integer = 0 To GridX.Columns.Count - 1
                     If GridX.Columns(i).Visible Then
-                        Select Case GridX.Columns(i).CellType.Name.ToString
+                        Select Case GridX.Columns(i).CellType.Name
                             Case "DataGridViewCheckBoxCell"
                             Case "DataGridViewImageCell"
                             Case Else
@@ -1711,7 +1711,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                     sw.WriteLine(String.Format("            <ss:Row ss:Height =""{0}"">", GridX.Rows(i).Height))
                     For j As Integer = 0 To GridX.Columns.Count - 1
                         If GridX.Columns(j).Visible Then
-                            Select Case GridX.Columns(j).CellType.Name.ToString
+                            Select Case GridX.Columns(j).CellType.Name
                                 Case "DataGridViewCheckBoxCell"
                                 Case "DataGridViewImageCell"
                                 Case Else
