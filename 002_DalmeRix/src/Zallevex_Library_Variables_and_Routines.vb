@@ -786,7 +786,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         'Out:month Name; latin
         ' ----------------------------------------------------------------------------------------
         Select Case Lang
-            Case 0
+            Case Languages.Arabic
                 Select Case codex
                     Case 1
                         Return "يناير"
@@ -815,7 +815,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                     Case Else
                         Return "غير محدد"
                 End Select
-            Case 1
+            Case Languages.English
                 Select Case codex
                     Case 1
                         Return "January"
