@@ -11,7 +11,7 @@ Public Class DifferentialCache
     Private LastKey As String
 
 
-    Private _AllowDatasetEncryption As EnumEncryptionMethod = EnumEncryptionMethod.No_Encryption
+    Private _EncryptionMethod As EnumEncryptionMethod = EnumEncryptionMethod.No_Encryption
 
     Public Enum EnumEncryptionMethod
         No_Encryption = 0
@@ -21,10 +21,10 @@ Public Class DifferentialCache
 
     Public Property EncryptionMethod() As EnumEncryptionMethod
         Get
-            Return _AllowDatasetEncryption
+            Return _EncryptionMethod
         End Get
         Set(ByVal value As EnumEncryptionMethod)
-            _AllowDatasetEncryption = value
+            _EncryptionMethod = value
         End Set
     End Property
 
@@ -138,7 +138,7 @@ Public Class DifferentialCache
                     End If
                     'Updates
                     If Not IsNothing(DS.Tables(0)) Then
-                        If DS.Tables(0).Rows.Count > 0 Then UpdatedRows(Tablex, DS.Tables(0))
+                        If DS.Tables(0).Rows.Count > 0 Then UpdateRows(Tablex, DS.Tables(0))
                     End If
                 End If
                 DS = Nothing
@@ -196,7 +196,7 @@ Public Class DifferentialCache
                 End If
                 'Updates
                 If Not IsNothing(UpdatedTbl) Then
-                    If UpdatedTbl.Rows.Count > 0 Then UpdatedRows(Tablex, UpdatedTbl)
+                    If UpdatedTbl.Rows.Count > 0 Then UpdateRows(Tablex, UpdatedTbl)
                 End If
             End If
             Tablex.TableName = TblName
@@ -331,7 +331,7 @@ Public Class DifferentialCache
     ''' <param name="Tablex">Source DataTable</param>
     ''' <param name="UpdatedTbl">Updated Bunch of Rows</param>
     ''' <remarks></remarks>
-    Private Sub UpdatedRows(ByRef Tablex As DataTable, ByVal UpdatedTbl As DataTable)
+    Private Sub UpdateRows(ByRef Tablex As DataTable, ByVal UpdatedTbl As DataTable)
         'ne9esser el Columns ma bein el available w ma bein el ray7 3ala served nefsi.
         Dim index As Integer
         'note3mil trim 3al QueryView men el serial

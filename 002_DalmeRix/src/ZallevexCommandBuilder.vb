@@ -8,15 +8,15 @@ Public Class ZallevexCommandBuilder
             Delcmd = DBcmd.GetDeleteCommand()
             Upcmd = DBcmd.GetUpdateCommand()
         End Using
-        Dim NewRowDefualtValue As Integer
+        Dim NewRowDefaultValue As Integer
         Dim LRetParam As SqlParameter
-        NewRowDefualtValue = -1
+        NewRowDefaultValue = -1
         ' Added rows with no key get temporary keys -1, -2, and so on; this must run before the
         ' primary key is set, since a key column rejects nulls.
         For Each R As DataRow In TblData.Rows
             If R.RowState = DataRowState.Added AndAlso IsDBNull(R(PrimaryColumnName)) Then
-                R(PrimaryColumnName) = NewRowDefualtValue
-                NewRowDefualtValue -= 1
+                R(PrimaryColumnName) = NewRowDefaultValue
+                NewRowDefaultValue -= 1
             End If
         Next
 
@@ -24,7 +24,7 @@ Public Class ZallevexCommandBuilder
             .PrimaryKey = New DataColumn() {TblData.Columns(PrimaryColumnName)}
             With TblData.Columns(PrimaryColumnName)
                 .AutoIncrement = True
-                .AutoIncrementSeed = NewRowDefualtValue
+                .AutoIncrementSeed = NewRowDefaultValue
                 .AutoIncrementStep = -1
             End With
         End With

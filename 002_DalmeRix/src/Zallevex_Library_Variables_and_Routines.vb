@@ -1017,9 +1017,9 @@ Public Module Zallevex_Library_Variables_and_Routines
         Return CodeX
     End Function
     Public Function GetTime(ByVal codex As Integer) As String
-        Dim tx As Int64 = codex \ 60
-        Dim ty As Int64 = codex - (tx * 60)
-        Return tx & ":" & ty & ":00" & " " & "1/1/2000"
+        Dim Hours As Int64 = codex \ 60
+        Dim Minutes As Int64 = codex - (Hours * 60)
+        Return Hours & ":" & Minutes & ":00" & " " & "1/1/2000"
     End Function
 
     Public Function FlatMinute(ByVal DateTimeValue As Date) As Integer
@@ -1057,7 +1057,7 @@ Public Module Zallevex_Library_Variables_and_Routines
         Dim hwndParent As IntPtr = IntPtr.Zero
         Dim fRequest As Integer = 4
         Dim lpszDriver As String = "Microsoft Access Driver (*.MDB)" & vbNullChar
-        Dim CrateOK As Boolean = CreateDataSource(hwndParent, fRequest, lpszDriver, "DSN=" & intDSName & vbNullChar & _
+        Dim CreateOK As Boolean = CreateDataSource(hwndParent, fRequest, lpszDriver, "DSN=" & intDSName & vbNullChar & _
                                  "Uid=Admin" & vbNullChar & _
                                  "pwd=" & vbNullChar & _
                                  "DBQ=" & intDBPath & vbNullChar)
@@ -1457,14 +1457,14 @@ Public Module Zallevex_Library_Variables_and_Routines
                     End If
                 End If
 
-                Dim ox As String = Dview.RowFilter
+                Dim SavedRowFilter As String = Dview.RowFilter
                 FrmSel.LoadData(Dview, RowFilter, True, "", 0, -1)
 
                 If Not IsNothing(ListOfSelections) Then
                     TelerikSharedCode_WinFormsControls.UnSelectAll(FrmSel.GetRadListControl)
-                    For Each sx As Integer In ListOfSelections
+                    For Each SelectedCode As Integer In ListOfSelections
                         For Each Item As RadListDataItem In FrmSel.GetRadListControl.Items
-                            If CType(Item.Value, Integer) = sx Then
+                            If CType(Item.Value, Integer) = SelectedCode Then
                                 Item.Selected = True
                                 Exit For
                             End If
@@ -1476,7 +1476,7 @@ Public Module Zallevex_Library_Variables_and_Routines
                     FrmSel.GetRadListControl.SelectAll()
                 End If
 
-                Dview.RowFilter = ox
+                Dview.RowFilter = SavedRowFilter
                 FrmSel.ShowDialog()
                 If IfCancel Then
                     Return False
