@@ -66,11 +66,11 @@ Public Class ExcelImporter
                                         ' If Fill throws, this line is never reached and the
                                         ' flag keeps the value from the previous import.
                                         DateIsInvalid = False
-                                        For Each rowx As DataRow In data.Rows
+                                        For Each SourceRow As DataRow In data.Rows
                                             ' Adds a row with column defaults. Cells skipped
                                             ' below, such as DBNull ones, keep those defaults.
                                             dTable.Rows.Add()
-                                            For Each value In rowx.ItemArray
+                                            For Each value In SourceRow.ItemArray
                                                 If Not IsNothing(value) Then
                                                     If Not IsDBNull(value) Then
                                                         With dTable.Columns(colindex)
@@ -185,13 +185,13 @@ Public Class ExcelImporter
                 Dim ExcelProcess As Microsoft.Office.Interop.Excel.Application
                 ExcelProcess = New Microsoft.Office.Interop.Excel.ApplicationClass
                 Try
-                    Dim Gradix As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(
+                    Dim WorkbookObj As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(
                         filePath)
 
                     ' GetSheetIndex opens the workbook in a separate Excel instance. An
                     ' unknown sheet name falls back to sheet 1, so the first sheet is imported
                     ' without any error.
-                    Dim SheetObj = Gradix.Sheets(GetSheetIndex(filePath, SheetName))
+                    Dim SheetObj = WorkbookObj.Sheets(GetSheetIndex(filePath, SheetName))
                     Dim RangeObj = SheetObj.UsedRange
                     Dim cell
                     ' The sheet column (1-based) that each column of Tablex reads from.
@@ -229,8 +229,8 @@ Public Class ExcelImporter
                     RangeObj = Nothing
                     SheetObj = Nothing
                     'close workbook
-                    Gradix.Close()
-                    Gradix = Nothing
+                    WorkbookObj.Close()
+                    WorkbookObj = Nothing
                     EnumResults = EnumResult.Success
 
                 Catch ex As Exception
@@ -276,18 +276,18 @@ Public Class ExcelImporter
                 ExcelProcess = New Microsoft.Office.Interop.Excel.ApplicationClass
                 Try
 
-                    Dim Gradix As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(
+                    Dim WorkbookObj As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(
                         filePath)
 
                     ' Sheets is 1-based and lists chart sheets as well as worksheets.
-                    For index As Integer = 1 To Gradix.Sheets.Count
-                        sheetsTable.SheetsNamesList.Add(Gradix.Sheets(index).Name)
+                    For index As Integer = 1 To WorkbookObj.Sheets.Count
+                        sheetsTable.SheetsNamesList.Add(WorkbookObj.Sheets(index).Name)
                     Next
 
 
                     'close workbook
-                    Gradix.Close()
-                    Gradix = Nothing
+                    WorkbookObj.Close()
+                    WorkbookObj = Nothing
                     sheetsTable.EnumResults = EnumResult.Success
 
                 Catch ex As Exception
@@ -319,19 +319,19 @@ Public Class ExcelImporter
         Dim ExcelProcess As Microsoft.Office.Interop.Excel.Application
         Try
             ExcelProcess = New Microsoft.Office.Interop.Excel.ApplicationClass
-            Dim Gradix As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(filePath)
+            Dim WorkbookObj As Microsoft.Office.Interop.Excel.Workbook = ExcelProcess.Workbooks.Open(filePath)
 
 
-            For i As Integer = 1 To Gradix.Sheets.Count
-                If Gradix.Sheets(i).Name = SheetName Then
+            For i As Integer = 1 To WorkbookObj.Sheets.Count
+                If WorkbookObj.Sheets(i).Name = SheetName Then
                     SheetIndex = i
                     Exit For
                 End If
             Next
 
             'close workbook
-            Gradix.Close()
-            Gradix = Nothing
+            WorkbookObj.Close()
+            WorkbookObj = Nothing
 
         Catch ex As Exception
             Dim errors As String = ex.ToString _
