@@ -144,8 +144,8 @@ Public Class DynamicReportTemplate
         ' height.
         Select Case ContentType
             Case ContentTypes.Image
-                Dim Items As Telerik.Reporting.PictureBox = New Telerik.Reporting.PictureBox()
-                With Items
+                Dim PictureItem As Telerik.Reporting.PictureBox = New Telerik.Reporting.PictureBox()
+                With PictureItem
                     .Name = "Img_Temp"
                     ' This matches the height added to the section, so ClearTemplate can subtract
                     ' it again.
@@ -158,7 +158,7 @@ Public Class DynamicReportTemplate
                         .Value = GetImage(Image)
                     End If
                 End With
-                RepItem.Items.Add(Items)
+                RepItem.Items.Add(PictureItem)
             Case ContentTypes.Text
                 RepItem.Items.Add(CreateHtmlTable(Height, Text, Width))
         End Select
@@ -218,14 +218,14 @@ Public Class DynamicReportTemplate
             .Body.Rows.Add(New Telerik.Reporting.TableBodyRow(New Telerik.Reporting.Drawing.Unit(Convert.ToDouble(Height), Telerik.Reporting.Drawing.UnitType.Pixel)))
             .ColumnGroups.Add(New Telerik.Reporting.TableGroup())
 
-            Dim groupTimeOfDay As New Telerik.Reporting.TableGroup()
-            groupTimeOfDay.Grouping.AddRange(New Telerik.Reporting.Data.Grouping() {New Telerik.Reporting.Data.Grouping("")})
-            oTable.RowGroups.Add(groupTimeOfDay)
+            Dim RowGroup As New Telerik.Reporting.TableGroup()
+            RowGroup.Grouping.AddRange(New Telerik.Reporting.Data.Grouping() {New Telerik.Reporting.Data.Grouping("")})
+            oTable.RowGroups.Add(RowGroup)
 
 
-            Dim HtmltextBoxParameter As New Telerik.Reporting.HtmlTextBox()
+            Dim HtmlTextBoxItem As New Telerik.Reporting.HtmlTextBox()
 
-            With HtmltextBoxParameter
+            With HtmlTextBoxItem
                 ' The match is case-sensitive and checks center, then right, then left. Without
                 ' any of them the default alignment is kept.
                 If Text.Contains("<P align=center") Then
@@ -240,8 +240,8 @@ Public Class DynamicReportTemplate
                 AddHandler .ItemDataBinding, AddressOf HtmlTextBox1_ItemDataBinding
             End With
 
-            oTable.Body.SetCellContent(0, 0, HtmltextBoxParameter)
-            oTable.Items.AddRange(New Telerik.Reporting.ReportItemBase() {HtmltextBoxParameter})
+            oTable.Body.SetCellContent(0, 0, HtmlTextBoxItem)
+            oTable.Items.AddRange(New Telerik.Reporting.ReportItemBase() {HtmlTextBoxItem})
         End With
         Return oTable
     End Function

@@ -254,9 +254,9 @@ Module TelerikReportingSupportCode
                         oGH = Nothing
 
                     Case GetType(Telerik.Reporting.GroupFooterSection).ToString
-                        Dim oGH As Telerik.Reporting.GroupFooterSection = obj
-                        AddProperty(oGH.Name, oGH.GetType.ToString, EnumReportObjectProperty.PrintOnEveryPage, oGH.PrintOnEveryPage)
-                        oGH = Nothing
+                        Dim oGF As Telerik.Reporting.GroupFooterSection = obj
+                        AddProperty(oGF.Name, oGF.GetType.ToString, EnumReportObjectProperty.PrintOnEveryPage, oGF.PrintOnEveryPage)
+                        oGF = Nothing
                 End Select
                 For Each itm As Object In ob.Items
                     ParseItems(itm)
@@ -285,10 +285,10 @@ Module TelerikReportingSupportCode
 
                 ' Searches the whole tree by name and uses only the first match. Rows whose
                 ' control no longer exists are skipped.
-                Dim ARIS As ReportItemBase() = RepObject.Items.Find(rw.Item("controlname"), True)
-                If ARIS.Length > 0 Then
+                Dim FoundItems As ReportItemBase() = RepObject.Items.Find(rw.Item("controlname"), True)
+                If FoundItems.Length > 0 Then
 
-                    Dim obj As Object = ARIS(0)
+                    Dim obj As Object = FoundItems(0)
 
 
                     Select Case CInt(rw.Item("PropertyType"))

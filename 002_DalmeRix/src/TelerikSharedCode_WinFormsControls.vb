@@ -15,15 +15,15 @@ Public Module TelerikSharedCode_WinFormsControls
         ' quotes: "5" gives Col=5 and "'A'" gives Col='A'. The rule name is built from the column
         ' alone, so two rules on one column share a name. False keeps the colour on the cell
         ' rather than the whole row.
-        Dim cfo_WrongSerialFormat_NotPosted_IN As New Telerik.WinControls.UI.ExpressionFormattingObject("Condition_" & _ColName, _ColName & "=" & _TargetValueForCondition, False)
+        Dim EqualValueRule As New Telerik.WinControls.UI.ExpressionFormattingObject("Condition_" & _ColName, _ColName & "=" & _TargetValueForCondition, False)
         ' FromArgb takes the top byte as alpha, so a plain RGB code comes out see-through.
         ' &HFF0000 gives a fully transparent red, while Color.Red.ToArgb(), which is -65536, stays
         ' opaque.
-        If _ForeColorCode_DefaultWhite = Integer.MinValue Then cfo_WrongSerialFormat_NotPosted_IN.CellForeColor = Color.White Else cfo_WrongSerialFormat_NotPosted_IN.CellForeColor = Color.FromArgb(_ForeColorCode_DefaultWhite)
+        If _ForeColorCode_DefaultWhite = Integer.MinValue Then EqualValueRule.CellForeColor = Color.White Else EqualValueRule.CellForeColor = Color.FromArgb(_ForeColorCode_DefaultWhite)
         ' When no back colour is given, the rule leaves the cell background alone.
-        If _BackColorCode_DefaultNothing <> Integer.MinValue Then cfo_WrongSerialFormat_NotPosted_IN.CellBackColor = Color.FromArgb(_BackColorCode_DefaultNothing)
+        If _BackColorCode_DefaultNothing <> Integer.MinValue Then EqualValueRule.CellBackColor = Color.FromArgb(_BackColorCode_DefaultNothing)
 
-        Return cfo_WrongSerialFormat_NotPosted_IN
+        Return EqualValueRule
     End Function
 
     ''' <summary>
@@ -1332,12 +1332,12 @@ Public Module TelerikSharedCode_WinFormsControls
             ' other object type throws here, and HasChanges has no Catch. An empty store reports
             ' no change.
             If Not IsNothing(_RadPropertyGrd.SelectedObject) AndAlso GetAllPropertyValues_StoreItems(_RadPropertyGrd).Count > 0 Then
-                Dim PPPropValue As String = "" ' -- 2013.08.07 
+                Dim SavedFilterValue As String = "" ' -- 2013.08.07 
 
                 ' Only the first filter descriptor is blanked for the loop, and any others stay in
                 ' force. Its value is put back only if it was non-empty.
                 If _RadPropertyGrd.FilterDescriptors.Count > 0 Then ' -- 2013.08.07 - Save Prop and set blank filter 
-                    PPPropValue = _RadPropertyGrd.FilterDescriptors(0).Value
+                    SavedFilterValue = _RadPropertyGrd.FilterDescriptors(0).Value
                     _RadPropertyGrd.FilterDescriptors(0).Value = ""
                 End If
 
@@ -1346,7 +1346,7 @@ Public Module TelerikSharedCode_WinFormsControls
                     If this_itm.IsModified Then NewGridContent_HasBeenModified = True : Exit For
                 Next
 
-                If Not String.IsNullOrEmpty(PPPropValue) Then _RadPropertyGrd.FilterDescriptors(0).Value = PPPropValue '-- 2013.08.07 
+                If Not String.IsNullOrEmpty(SavedFilterValue) Then _RadPropertyGrd.FilterDescriptors(0).Value = SavedFilterValue '-- 2013.08.07 
             End If
             Return NewGridContent_HasBeenModified
         End Function
