@@ -21,7 +21,7 @@ Public Class RadGridViewEvents
     Private BestFitTag As String = "BestFit"
     Private MinfillColumnWidth As Integer = 150
     Private ColName As String
-    Private IsVisible As Integer
+    Private VScrollBarVisibility As Integer
     ''' <summary>
     ''' The row index set by this grid's last RowsChanged.
     ''' </summary>
@@ -33,24 +33,24 @@ Public Class RadGridViewEvents
     ''' MinfillColumnWidth.
     ''' </summary>
     Public Sub SetFillColumn(ByVal Grid As RadGridView, ByVal col As GridViewColumn)
-        Dim mycolumn As Integer
-        mycolumn = Grid.Width
+        Dim FillWidth As Integer
+        FillWidth = Grid.Width
         For Each c As GridViewDataColumn In Grid.Columns
             ' Grouped columns are not shown as columns, so they are skipped like hidden ones.
             If c.IsVisible And Not Grid.GroupDescriptors.Contains(c.Name, False) Then
                 If col.Name <> c.Name Then
-                    mycolumn = mycolumn - c.Width + 1
+                    FillWidth = FillWidth - c.Width + 1
                 End If
             End If
         Next
-        mycolumn = mycolumn - _
+        FillWidth = FillWidth - _
                 ((Grid.GroupDescriptors.Count) * 22) _
                  - Grid.TableElement.RowHeaderColumnWidth + (1 * Grid.GroupDescriptors.Count)
         If Grid.GridViewElement.TableElement.VScrollBar.Visibility = ElementVisibility.Visible Then
-            mycolumn = mycolumn - Grid.GridViewElement.TableElement.VScrollBar.Size.Width
+            FillWidth = FillWidth - Grid.GridViewElement.TableElement.VScrollBar.Size.Width
         End If
-        If mycolumn > MinfillColumnWidth Then
-            col.Width = mycolumn
+        If FillWidth > MinfillColumnWidth Then
+            col.Width = FillWidth
         Else
             col.Width = MinfillColumnWidth
         End If
@@ -121,7 +121,7 @@ Public Class RadGridViewEvents
         ' Always attached, so the built-in menu is cancelled unless ShowDefaultContextMenu_ is
         ' True. The default menu then gets the font item, whose handler reads Grid.
         If ShowDefaultContextMenu_ Then Grid = Grid_
-        AddHandler Grid_.ContextMenuOpening, AddressOf Data1_ContextMenuOpening
+        AddHandler Grid_.ContextMenuOpening, AddressOf RadGridView_ContextMenuOpening
 
         If AddResizeOnColumnViewchanged Then
             Grid = Grid_
@@ -133,16 +133,16 @@ Public Class RadGridViewEvents
 
         If AddResizeOnColumnWidthChanged Then
             Grid = Grid_
-            AddHandler Grid_.ColumnWidthChanged, AddressOf Data1_ColumnWidthChanged
+            AddHandler Grid_.ColumnWidthChanged, AddressOf RadGridView_ColumnWidthChanged
         End If
 
         If BestFitcolumns Then
             Grid = Grid_
             BestFitTag = BestFitTag_
-            AddHandler Grid_.CellEndEdit, AddressOf Data1_CellEndEdit
+            AddHandler Grid_.CellEndEdit, AddressOf RadGridView_CellEndEdit
         End If
     End Sub
-    Private Sub Data1_CellEndEdit(ByVal sender As Object, ByVal e As GridViewCellEventArgs)
+    Private Sub RadGridView_CellEndEdit(ByVal sender As Object, ByVal e As GridViewCellEventArgs)
         ' Indices of -1 are skipped, so only cells in real rows and columns are fitted.
         If e.RowIndex > -1 AndAlso e.ColumnIndex > -1 Then
 
@@ -163,7 +163,7 @@ Public Class RadGridViewEvents
             End With
         End If
     End Sub
-    Private Sub Data1_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs)
+    Private Sub RadGridView_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs)
         With Grid
 
             If .Columns.Contains(ColName) Then
@@ -182,7 +182,7 @@ Public Class RadGridViewEvents
         End Using
 
     End Sub
-    Private Sub Data1_ContextMenuOpening(ByVal sender As Object, ByVal e As ContextMenuOpeningEventArgs)
+    Private Sub RadGridView_ContextMenuOpening(ByVal sender As Object, ByVal e As ContextMenuOpeningEventArgs)
         If Not ShowDefaultContextMenu Then
             e.Cancel = True
         Else
@@ -206,7 +206,7 @@ Public Class RadGridViewEvents
             End If
         End With
         ' Records scrollbar visibility so RowsChanged refits only when it flips.
-        IsVisible = DirectCast(sender, RadGridView).GridViewElement.TableElement.VScrollBar.Visibility
+        VScrollBarVisibility = DirectCast(sender, RadGridView).GridViewElement.TableElement.VScrollBar.Visibility
 
     End Sub
     Private Sub Column_RadPropertyChanged(ByVal sender As Object, ByVal e As RadPropertyChangedEventArgs)
@@ -245,12 +245,12 @@ Public Class RadGridViewEvents
         If AddResizeOnRowsChanged Then
             ' A scrollbar that appears or disappears changes the free width, so the fill column is
             ' refit only then.
-            If Grid.GridViewElement.TableElement.VScrollBar.Visibility <> IsVisible Then
+            If Grid.GridViewElement.TableElement.VScrollBar.Visibility <> VScrollBarVisibility Then
                 If Grid.Columns.Contains(ColName) Then
                     SetFillColumn(Grid, Grid.Columns(ColName))
                 End If
             End If
-            IsVisible = Grid.GridViewElement.TableElement.VScrollBar.Visibility
+            VScrollBarVisibility = Grid.GridViewElement.TableElement.VScrollBar.Visibility
         End If
 
     End Sub
