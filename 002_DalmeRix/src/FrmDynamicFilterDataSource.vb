@@ -23,9 +23,9 @@ Public Class FrmDynamicFilterDataSource
                 Dim Pos As Point = Me.PointToScreen(New Point(e.X, e.Y))
                 ' This is the offset since the last move event. For example, moving from (100,50)
                 ' to (110,47) shifts the form 10 right and 3 up.
-                Dim Val1 As Integer = Pos.X - lastPosition.X
-                Dim Val2 As Integer = Pos.Y - lastPosition.Y
-                Me.Location = New Point(Me.Location.X + Val1, Me.Location.Y + Val2)
+                Dim OffsetX As Integer = Pos.X - lastPosition.X
+                Dim OffsetY As Integer = Pos.Y - lastPosition.Y
+                Me.Location = New Point(Me.Location.X + OffsetX, Me.Location.Y + OffsetY)
                 ' Storing the new point makes each move apply only its own step.
                 lastPosition = Pos
             End If
@@ -42,10 +42,10 @@ Public Class FrmDynamicFilterDataSource
     ''' </summary>
     Public Property FormMode() As EnumFormMode
         Get
-            Return _MyMode
+            Return _FormMode
         End Get
         Set(ByVal value As EnumFormMode)
-            _MyMode = value
+            _FormMode = value
         End Set
     End Property
 #End Region
@@ -71,8 +71,8 @@ Public Class FrmDynamicFilterDataSource
     ''' </summary>
     Private Sub LoadActiveColumns_and_Operators(ByVal _SelectedColumnName As String)
         TxtColumn.ClearAll()
-        For Each Lix As ListItem In ActiveColumns
-            TxtColumn.Items.Add(New ListItem(Lix.MyText, Lix.MyValue))
+        For Each ColumnItem As ListItem In ActiveColumns
+            TxtColumn.Items.Add(New ListItem(ColumnItem.MyText, ColumnItem.MyValue))
         Next
         LoadOperators(_SelectedColumnName)
     End Sub
@@ -109,7 +109,7 @@ Public Class FrmDynamicFilterDataSource
         TelerikReport = 2
     End Enum
 
-    Private _MyMode As EnumFormMode = EnumFormMode.NotSet
+    Private _FormMode As EnumFormMode = EnumFormMode.NotSet
     Private LstX2 As ListX2 = Nothing
     Private FrmRepx As FrmTelerikReportViewer
     Private ActiveDataSource As DataTable
@@ -405,8 +405,8 @@ Public Class FrmDynamicFilterDataSource
 
 #Region "تغيير القيم الخاصة بطريقة المقارنة"
     Private Sub txtOperator_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOperator.SelectedIndexChanged
-        Dim CodX As Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators = txtOperator.GetCodex
-        If CodX = Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Between Then
+        Dim SelectedOperator As Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators = txtOperator.GetCodex
+        If SelectedOperator = Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.EnumFilterOperators.Between Then
             ' LoadOperators does not offer Between for these columns. This keeps the second value
             ' hidden if Between is selected anyway.
             If GetSelectedColumnName.EndsWith(FrmTelerikReportViewer.GetDateColumnAutoEndPrefix) Then
@@ -493,11 +493,11 @@ Public Class FrmDynamicFilterDataSource
                             txtvalue1.BeginUpdate()
                             txtvalue1.SuspendLayout()
                             ' The first column of the returned table holds the values listed.
-                            Using SmallerTBL As DataTable = Zallevex_Library_Variables_and_Routines.GetUniqueTable(Me.ActiveDataSource, GetSelectedColumnName)
+                            Using UniqueValuesTbl As DataTable = Zallevex_Library_Variables_and_Routines.GetUniqueTable(Me.ActiveDataSource, GetSelectedColumnName)
                                 ' Above 5000 distinct values the dropdown stays empty, and the
                                 ' value can still be typed freely.
-                                If SmallerTBL.Rows.Count <= 5000 Then
-                                    For Each Row As DataRow In SmallerTBL.Rows
+                                If UniqueValuesTbl.Rows.Count <= 5000 Then
+                                    For Each Row As DataRow In UniqueValuesTbl.Rows
                                         txtvalue1.Items.Add(Row.Item(0))
                                     Next
                                 Else
