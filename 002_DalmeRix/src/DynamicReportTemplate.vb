@@ -339,12 +339,10 @@ Public Class DynamicReportTemplate
         Return newStr
     End Function
     Public Function GetImage(ByVal Image As Byte()) As Drawing.Image
-        Dim newImage As Drawing.Image
         ' The stream is not closed because an image made by Image.FromStream needs its stream for
         ' as long as the image is in use.
         Dim mstream As New IO.MemoryStream(Image, 0, Image.Length)
-        newImage = Drawing.Image.FromStream(mstream)
-        Return newImage
+        Return Drawing.Image.FromStream(mstream)
     End Function
     Public Class ReportSectionsClass
         Public ReportHeader As Telerik.Reporting.ReportHeaderSection = Nothing

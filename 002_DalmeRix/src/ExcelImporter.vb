@@ -141,12 +141,10 @@ Public Class ExcelImporter
                                             rowindex += 1
                                             colindex = 0
                                         Next
-                                        EnumResults = EnumResult.Success
-                                        Return EnumResults
+                                        Return EnumResult.Success
                                     Catch ex As Exception
-                                        Dim errors As String = ex.ToString _
-                                            + " :: Dalmerix.ExcelImporter.ImportFileToDataTable"
-                                        LogError(errors)
+                                        LogError(ex.ToString _
+                                            + " :: Dalmerix.ExcelImporter.ImportFileToDataTable")
                                         Return EnumResult.Error_
                                     End Try
                                 End Using
@@ -234,9 +232,8 @@ Public Class ExcelImporter
                     EnumResults = EnumResult.Success
 
                 Catch ex As Exception
-                    Dim errors As String = ex.ToString _
-                        + " :: Dalmerix.ExcelDllImporter.ImportRawFileDataToDataTable"
-                    LogError(errors)
+                    LogError(ex.ToString _
+                        + " :: Dalmerix.ExcelDllImporter.ImportRawFileDataToDataTable")
                     ' Rows already added to Tablex stay in it.
                     EnumResults = EnumResult.Error_
                 Finally
@@ -291,9 +288,8 @@ Public Class ExcelImporter
                     sheetsTable.EnumResults = EnumResult.Success
 
                 Catch ex As Exception
-                    Dim errors As String = ex.ToString _
-                        + " :: Dalmerix.ExcelDllImporter.GetSheetsNamesList"
-                    LogError(errors)
+                    LogError(ex.ToString _
+                        + " :: Dalmerix.ExcelDllImporter.GetSheetsNamesList")
 
                 Finally
                     ExcelProcess.Workbooks.Close()
@@ -334,9 +330,8 @@ Public Class ExcelImporter
             WorkbookObj = Nothing
 
         Catch ex As Exception
-            Dim errors As String = ex.ToString _
-                + " :: Dalmerix.ExcelImporter.GetSheetIndex"
-            LogError(errors)
+            LogError(ex.ToString _
+                + " :: Dalmerix.ExcelImporter.GetSheetIndex")
 
         Finally
             If Not IsNothing(ExcelProcess) Then

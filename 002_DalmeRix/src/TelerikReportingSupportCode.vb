@@ -122,25 +122,19 @@ Module TelerikReportingSupportCode
     ''' default value is returned.
     ''' </summary>
     Public Function ConvertUnitToCentimeters(ByVal Measure As Unit) As Unit
-        Dim u As Unit
         Select Case Measure.Type
             Case UnitType.Cm
                 Return Measure
             Case UnitType.Inch
-                u = New Unit(Measure.Value * 2.54, UnitType.Cm)
-                Return u
+                Return New Unit(Measure.Value * 2.54, UnitType.Cm)
             Case UnitType.Mm
-                u = New Unit(Measure.Value * 0.1, UnitType.Cm)
-                Return u
+                Return New Unit(Measure.Value * 0.1, UnitType.Cm)
             Case UnitType.Pica
-                u = New Unit(Measure.Value * 0.423333333, UnitType.Cm)
-                Return u
+                Return New Unit(Measure.Value * 0.423333333, UnitType.Cm)
             Case UnitType.Pixel
-                u = New Unit(Measure.Value * 0.026458333, UnitType.Cm)
-                Return u
+                Return New Unit(Measure.Value * 0.026458333, UnitType.Cm)
             Case UnitType.Point
-                u = New Unit(Measure.Value * 0.035277778, UnitType.Cm)
-                Return u
+                Return New Unit(Measure.Value * 0.035277778, UnitType.Cm)
         End Select
     End Function
 
@@ -149,8 +143,7 @@ Module TelerikReportingSupportCode
     ''' "X.Sales" with UID "42" gives "&lt;startup&gt;\temp\reports\X.Sales_42.trxml".
     ''' </summary>
     Public Function GetReportAdvancedFormattingFileName(ByVal Rep As Telerik.Reporting.Report, ByVal _UID As String) As String
-        Dim FileName As String = Application.StartupPath & "\temp\reports\" & Rep.GetType.ToString & IIf(_UID.Trim.Length > 0, "_" & _UID, "") & ".trxml"
-        Return FileName
+        Return Application.StartupPath & "\temp\reports\" & Rep.GetType.ToString & IIf(_UID.Trim.Length > 0, "_" & _UID, "") & ".trxml"
 
     End Function
 
@@ -204,8 +197,7 @@ Module TelerikReportingSupportCode
         ''' There is no UID part, so every instance of a report type reads and writes the same file.
         ''' </summary>
         Private Function GetReportFormatFileName() As String
-            Dim FileName As String = Application.StartupPath & "\temp\reports\" & RepObject.GetType.ToString & "_Format.xml"
-            Return FileName
+            Return Application.StartupPath & "\temp\reports\" & RepObject.GetType.ToString & "_Format.xml"
         End Function
 
         Public Sub SaveReportFormatToFile()

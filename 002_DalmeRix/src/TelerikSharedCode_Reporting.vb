@@ -26,7 +26,7 @@ Public Module TelerikSharedCode_Reporting
     Public Function GetWhiteZeroFormattingRule(ByVal FieldName As String) As Telerik.Reporting.Drawing.FormattingRule
         Dim fr As New Telerik.Reporting.Drawing.FormattingRule
 
-        fr.Filters.Add("=" & FieldName, FilterOperator.Equal, CStr(0))
+        fr.Filters.Add("=" & FieldName, FilterOperator.Equal, "0")
         fr.Style.Color = System.Drawing.Color.White
         Return fr
 
@@ -38,7 +38,7 @@ Public Module TelerikSharedCode_Reporting
     Public Function GetHidden_NotVisible_FormattingRule(ByVal FieldName As String) As Telerik.Reporting.Drawing.FormattingRule
         Dim fr As New Telerik.Reporting.Drawing.FormattingRule
 
-        fr.Filters.Add("=" & FieldName, FilterOperator.Equal, CStr(0))
+        fr.Filters.Add("=" & FieldName, FilterOperator.Equal, "0")
         fr.Style.Visible = False
         Return fr
 

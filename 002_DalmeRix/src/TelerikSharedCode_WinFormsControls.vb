@@ -1374,9 +1374,6 @@ Public Module TelerikSharedCode_WinFormsControls
         ''' </summary>
         Public Shared Sub ApplySearchFilter_OnTiles_NoExceptionHandling(ByVal Panorama_ As Telerik.WinControls.UI.RadPanorama, ByVal SearchString_ As String)
             Try
-                Dim VisibleTilesCount_Int As Integer = 0
-                Dim HiddenTilesCount_Int As Integer = 0
-
                 ' An empty string shows every tile and stops. Nothing does the same, since VB
                 ' compares it equal to "".
                 If SearchString_ = "" Then
