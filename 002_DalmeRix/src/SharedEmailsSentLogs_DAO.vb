@@ -624,38 +624,38 @@ Public Class SharedEmailsSentLogs_DAO : Inherits ZallevexDAO_Base : Implements I
         Try
             For Each R As DataRow In GetDataTable(Cols, Filters, RowNumber, ResultsCount, SortColumns, , GroupBy).Tables(0).Rows
 
-                Dim Col_Value As New SharedEmailsSentLogInfo
-                For Each Str As EnumColumns In Cols
-                    Select Case Str
+                Dim Record As New SharedEmailsSentLogInfo
+                For Each Col As EnumColumns In Cols
+                    Select Case Col
                         Case EnumColumns.Serial
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Serial = CInt(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Serial = CInt(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Fromemail
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Fromemail = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Fromemail = CStr(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Toemail
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Toemail = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Toemail = CStr(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Scode
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Scode = CInt(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Scode = CInt(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Servernow
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Servernow = CDate(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Servernow = CDate(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Worker
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Worker = CInt(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Worker = CInt(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Movedate
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Movedate = CInt(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Movedate = CInt(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Msgtitle
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Msgtitle = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Msgtitle = CStr(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Msgbody
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Msgbody = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Msgbody = CStr(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Attachment
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Attachment = R.Item(GetColumnName(Str))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Attachment = R.Item(GetColumnName(Col))
                         Case EnumColumns.Filename
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Filename = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Filename = CStr(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Sendstatus
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Sendstatus = CInt(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Sendstatus = CInt(R.Item(GetColumnName(Col)))
                         Case EnumColumns.Rawdata
-                            If Not IsDBNull(R.Item(GetColumnName(Str))) Then Col_Value.Rawdata = CStr(R.Item(GetColumnName(Str)))
+                            If Not IsDBNull(R.Item(GetColumnName(Col))) Then Record.Rawdata = CStr(R.Item(GetColumnName(Col)))
                     End Select
                 Next
-                ListOfRecords.Add(Col_Value)
+                ListOfRecords.Add(Record)
             Next
         Catch ex As Exception
             LogError(ex, " :: SharedEmailsSentLogs.GetListDataObj")
