@@ -485,16 +485,16 @@ Public Class FrmTelerikReportViewer
         ' get the column name.
         For Each itm As ZallevexCTLS2.ListItem In Me.CriteriaList
             '------------------------- For Date Columns , add extra Search Field ------------------
-            Dim TargetColName As String = itm.MyValue.Replace("=", ""), DateBeforeExtractorAddedColName As String = ""
+            Dim TargetColName As String = itm.MyValue.Replace("=", ""), DateTextColName As String = ""
             If Not IsNothing(ReportDataSourceTBL) AndAlso Not IsNothing(ReportDataSourceTBL.Columns(TargetColName)) Then
                 If ReportDataSourceTBL.Columns(TargetColName).DataType Is GetType(Date) Then
                     '------------------------ add extra  traget column for before
-                    DateBeforeExtractorAddedColName = TargetColName & GetDateColumnAutoEndPrefix
-                    NewSearchCols.Add(New ZallevexCTLS2.ListItem(itm.MyText, DateBeforeExtractorAddedColName))
+                    DateTextColName = TargetColName & GetDateColumnAutoEndPrefix
+                    NewSearchCols.Add(New ZallevexCTLS2.ListItem(itm.MyText, DateTextColName))
                     ' The twin column is created and filled only once. Rows added to the table
                     ' later get no text in it.
-                    If IsNothing(ReportDataSourceTBL.Columns(DateBeforeExtractorAddedColName)) Then
-                        ReportDataSourceTBL.Columns.Add(DateBeforeExtractorAddedColName, GetType(String))
+                    If IsNothing(ReportDataSourceTBL.Columns(DateTextColName)) Then
+                        ReportDataSourceTBL.Columns.Add(DateTextColName, GetType(String))
                         '---------------------- Assigning Up Value
                         For Each row As DataRow In ReportDataSourceTBL.Rows
                             ' Reading the values of a deleted row throws, so such rows are
@@ -503,9 +503,9 @@ Public Class FrmTelerikReportViewer
                                 If IsDBNull(row(TargetColName)) Then
                                     ' Null dates become empty text, so they match only an empty
                                     ' search.
-                                    row(DateBeforeExtractorAddedColName) = ""
+                                    row(DateTextColName) = ""
                                 Else
-                                    row(DateBeforeExtractorAddedColName) = CType(row(TargetColName), Date).ToShortDateString
+                                    row(DateTextColName) = CType(row(TargetColName), Date).ToShortDateString
                                 End If
                             End If
 
@@ -542,11 +542,11 @@ Public Class FrmTelerikReportViewer
                     Case 1 ' en
                         .Append("The following filters have been applied on the report : ")
                 End Select
-                Dim v As Boolean = True
+                Dim IsFirstFilter As Boolean = True
                 For Each fil As Shared_Dynamic_Filters_Code_Structure.MainFilterStructure.FilterDetailsRow In CurrentFilters.Filters
 
-                    If v = True Then
-                        v = False
+                    If IsFirstFilter = True Then
+                        IsFirstFilter = False
                     Else
                         .Append(" + ")
                     End If
@@ -567,8 +567,8 @@ Public Class FrmTelerikReportViewer
         If Not IsNothing(RepViewer1.Report) Then
             ' Counts the padding rows (order column = 1) so the setup form starts from the current
             ' number.
-            Dim t As Integer = Me.ReportDataSourceTBL.Select(TelerikReportingSupportCode.UniquePrimaryOrderColumnName + "=1").Length
-            Using frm As New FrmTReportSetup(RepViewer1.Report, Me, t)
+            Dim EmptyRowsCount As Integer = Me.ReportDataSourceTBL.Select(TelerikReportingSupportCode.UniquePrimaryOrderColumnName + "=1").Length
+            Using frm As New FrmTReportSetup(RepViewer1.Report, Me, EmptyRowsCount)
                 frm.ShowDialog()
             End Using
 
@@ -715,9 +715,9 @@ Public Class FrmTelerikReportViewer
                     Me.Cursor = Cursors.WaitCursor
                     args.Cancel = True
 
-                    Using SAVEdialogNewILabel As New SaveFileDialog
+                    Using PdfSaveDialog As New SaveFileDialog
                         Try
-                            With SAVEdialogNewILabel
+                            With PdfSaveDialog
                                 .Filter = "PDF Files | *.pdf"
                                 .FileName = CType(sender, Telerik.ReportViewer.WinForms.ReportViewer).Report.DocumentName
                                 If .ShowDialog <> DialogResult.Cancel And .FileName.ToString.Length > 0 Then
