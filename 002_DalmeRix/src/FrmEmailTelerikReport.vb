@@ -325,7 +325,7 @@ Public Class FrmEmailTelerikReport
     ''' IfCancel is set to True before closing so that callers checking the shared flag treat the
     ''' dialog as cancelled. saveimage_Click resets it to False before sending.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles closeimage.Click
+    Private Sub closeimage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles closeimage.Click
         Select Case Lang
             Case Languages.Arabic
                 If Conf("إغلاق الشاشه ؟", False) Then

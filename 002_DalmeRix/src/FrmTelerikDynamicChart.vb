@@ -52,7 +52,7 @@ Public Class FrmTelerikDynamicChart
             Chart1.SuspendUpdate()
             Try
                 Dim WorkingDataSet As New DataSet("D")
-                Dim CatgoryMember As String = CType(Me.txtmainfield.Items(Me.txtmainfield.SelectedIndex), ZallevexCTLS2.ListItem).MyValue
+                Dim CategoryMember As String = CType(Me.txtmainfield.Items(Me.txtmainfield.SelectedIndex), ZallevexCTLS2.ListItem).MyValue
 
                 With Me.Chart1
                     .DataSource = Nothing
@@ -64,26 +64,26 @@ Public Class FrmTelerikDynamicChart
                 For Each lstitem As Telerik.WinControls.UI.RadListDataItem In LstColumns.SelectedItems
                     Select Case Me.GetChartType
                         Case EnumChartType.BarChart
-                            Dim MySer As New BarSeries(CType(lstitem.Value, String), CatgoryMember)
+                            Dim MySer As New BarSeries(CType(lstitem.Value, String), CategoryMember)
                             MySer.DataMember = "tbl_" & lstitem.Value
                             Me.Chart1.Series.Add(MySer)
                             Exit Select
                         Case EnumChartType.LineChart
                             Dim MySer As New LineSeries(lstitem.Value.ToString)
                             MySer.DataMember = "tbl_" & lstitem.Value
-                            MySer.CategoryMember = CatgoryMember
+                            MySer.CategoryMember = CategoryMember
                             Me.Chart1.Series.Add(MySer)
                             Exit Select
                         Case EnumChartType.PieChart
                             Dim MySer As New PieSeries(CType(lstitem.Value, String))
                             MySer.DataMember = "tbl_" & lstitem.Value
-                            MySer.DisplayMember = CatgoryMember
+                            MySer.DisplayMember = CategoryMember
                             Me.Chart1.Series.Add(MySer)
                             Exit Select
                     End Select
                     ' One table per selected field. A duplicate field value gives a duplicate
                     ' table name, which throws and is caught below.
-                    WorkingDataSet.Tables.Add(Me.GetShapedDataTable(Me.TBLData, CatgoryMember, CType(lstitem.Value, String), "tbl_" & lstitem.Value))
+                    WorkingDataSet.Tables.Add(Me.GetShapedDataTable(Me.TBLData, CategoryMember, CType(lstitem.Value, String), "tbl_" & lstitem.Value))
                 Next
 
                 Me.Chart1.DataSource = WorkingDataSet
