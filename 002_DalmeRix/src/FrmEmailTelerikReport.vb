@@ -143,8 +143,7 @@ Public Class FrmEmailTelerikReport
             ' A blank subject falls back to an unpadded timestamp. For example, day 5, month 3,
             ' 14:07:09 gives "5.3.<year>-14.7.9". Otherwise the subject is made into a file name.
             Dim tmpFileNameWithoutExtension As String = IIf(txtsubject.Text.Trim.Length = 0, Now.Day & "." & Now.Month & "." & Now.Year & "-" & Now.Hour & "." & Now.Minute & "." & Now.Second, GetValidFileName_TobeSavedOnDesk(txtsubject.Text.Trim))
-            Dim tmpFileName As String = SaveReportFileToDesk_NoExceptionHandling(tmpFileNameWithoutExtension)
-            Process.Start(tmpFileName)
+            Process.Start(SaveReportFileToDesk_NoExceptionHandling(tmpFileNameWithoutExtension))
             Exit Sub
         Catch ex As Exception
             LogError(ex.ToString)

@@ -90,8 +90,7 @@ Public Class FrmTelerikDynamicChart
                 Me.Chart1.Refresh()
 
             Catch ex As Exception
-                Dim ErrMsg As String = ex.ToString & " :: @Dalmerix.FrmTelerikDynamicChart.btnGenerate_Click"
-                LogError(ErrMsg)
+                LogError(ex.ToString & " :: @Dalmerix.FrmTelerikDynamicChart.btnGenerate_Click")
                 Connerror("")
             Finally
                 Chart1.ResumeUpdate()

@@ -720,7 +720,7 @@ Public Class FrmTelerikReportViewer
                             With PdfSaveDialog
                                 .Filter = "PDF Files | *.pdf"
                                 .FileName = CType(sender, Telerik.ReportViewer.WinForms.ReportViewer).Report.DocumentName
-                                If .ShowDialog <> DialogResult.Cancel And .FileName.ToString.Length > 0 Then
+                                If .ShowDialog <> DialogResult.Cancel And .FileName.Length > 0 Then
                                     ' A False result is turned into an exception so it is logged
                                     ' and reported like any other failure.
                                     If TelerikReportingSupportCode.ExportTelerikReportToPDF(.FileName, CType(CType(sender, Telerik.ReportViewer.WinForms.ReportViewer).Report, Telerik.Reporting.Report)) = False Then
