@@ -537,9 +537,9 @@ Public Class FrmTelerikReportViewer
             Dim str As New Text.StringBuilder
             With str
                 Select Case Zallevex_Library_Variables_and_Routines.Lang
-                    Case 0 ' arabic
+                    Case Languages.Arabic
                         .Append("تم تطبيق التصفيات التالية على التقرير : ")
-                    Case 1 ' en
+                    Case Languages.English
                         .Append("The following filters have been applied on the report : ")
                 End Select
                 Dim IsFirstFilter As Boolean = True
@@ -621,9 +621,9 @@ Public Class FrmTelerikReportViewer
             End Try
         Else
             Select Case Zallevex_Library_Variables_and_Routines.Lang
-                Case 0
+                Case Languages.Arabic
                     Connerror("لا يمكن تحميل ملفات رأس و ذيل التقرير ، رجاء إعادة تحميل النظام من البداية . . . ")
-                Case 1
+                Case Languages.English
                     Connerror("Unable to Load Report Templates Cache, please restart the Software . . . ")
             End Select
         End If
