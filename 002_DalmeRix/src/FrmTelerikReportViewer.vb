@@ -365,7 +365,7 @@ Public Class FrmTelerikReportViewer
         End With
 
     End Sub
-    '------------------------------------------- step 1 - send email to configure
+    '------------------------------------------- send email to configure
     Private Sub BuildEmailList(ByVal _EmailsList As List(Of String), Optional ByVal Reptitle As String = "", Optional ByVal _EmailSubject As String = "", Optional ByVal _EmailBody As String = "", Optional ByVal _toEmail As String = "")
         ' The caller's list is kept, not copied, so later changes to it show up when the email
         ' form opens.
