@@ -96,7 +96,7 @@ Public Class FrmGetDate
     End Sub
     Private Sub TranslateForm()
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 1
+            Case Languages.English
                 btnallData.Text = "All Data"
                 BtnConfirm.Text = "OK"
                 BtnCancel.Text = "Cancel"
@@ -189,9 +189,9 @@ Public Class FrmGetDate
 
         ' DateStr is set only for Lang 0 and 1. For other languages the previous label stays.
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 0
+            Case Languages.Arabic
                 Zallevex_Library_Variables_and_Routines.DateStr = " كل البيانات "
-            Case 1
+            Case Languages.English
                 Zallevex_Library_Variables_and_Routines.DateStr = " All Data "
         End Select
 
@@ -209,9 +209,9 @@ Public Class FrmGetDate
 
         Zallevex_Library_Variables_and_Routines.IfCancel = False
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 0
+            Case Languages.Arabic
                 Zallevex_Library_Variables_and_Routines.DateStr = " من  " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
-            Case 1
+            Case Languages.English
                 Zallevex_Library_Variables_and_Routines.DateStr = " from " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
         End Select
         If Me.txtfrom.Visible And Me.txtto.Visible Then

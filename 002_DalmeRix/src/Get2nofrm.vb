@@ -30,7 +30,7 @@ Public Class Get2nofrm
         ' Lang 1 switches to English with left-to-right placement; any other value keeps the
         ' designer's right-to-left layout.
         Select Case Lang
-            Case 1
+            Case Languages.English
                 lblmsg.Text = "Please select Range"
                 Label2.Text = "From"
                 Label3.Text = "To"
@@ -45,7 +45,7 @@ Public Class Get2nofrm
                 txtto.Left = 180
                 BtnSave.Left = 57
                 BtnCancel.Left = 161
-            Case 0
+            Case Languages.Arabic
                 lblmsg.Text = "رجاء إختيار المدى المطلوب"
         End Select
     End Sub

@@ -214,9 +214,9 @@ Public Class ListX2
                             ' Only Lang values 0 and 1 open the window, with a title in Arabic or
                             ' English; any other value does nothing.
                             Select Case Lang
-                                Case 0
+                                Case Languages.Arabic
                                     ActivateAdvancedSearch("بحث متقدم")
-                                Case 1
+                                Case Languages.English
                                     ActivateAdvancedSearch("Advanced Search")
                             End Select
 
