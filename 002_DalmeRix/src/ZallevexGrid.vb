@@ -59,21 +59,20 @@ Public Class ZallevexGrid
     Public Event OutKeyDown(ByVal KeyCode As System.Windows.Forms.Keys)
     Public Event InKeyDown(ByVal KeyCode As System.Windows.Forms.Keys)
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
-        ' 13 is the Enter key code. Enter becomes a Tab and is consumed. Send does not wait for
+        ' Enter becomes a Tab and is consumed. Send does not wait for
         ' the Tab to be handled, so EnterPressed reports the cell where Enter was pressed.
-        If KeyNavigate And msg.WParam.ToInt32 = 13 Then
+        If KeyNavigate And msg.WParam.ToInt32 = Keys.Enter Then
             SendKeys.Send("{tab}")
             RaiseEvent EnterPressed(CurrentCell.RowNumber, CurrentCell.ColumnNumber)
             Return True
         End If
         'add search to find f3 press
-        If msg.WParam.ToInt32 = 114 Then
-            ' 114 is the F3 key code.
+        If msg.WParam.ToInt32 = Keys.F3 Then
             If AutoSearch Then FindFast()
         End If
         'go to top level control
-        If msg.WParam.ToInt32 = 113 Then
-            ' 113 is the F2 key code. Every focusable top-level control takes focus in turn, but
+        If msg.WParam.ToInt32 = Keys.F2 Then
+            ' Every focusable top-level control takes focus in turn, but
             ' focus always ends back on the grid.
             For Each ctrl As Control In Me.TopLevelControl.Controls
                 If ctrl.CanFocus Then
