@@ -210,9 +210,9 @@ Public Class FrmGetDate
         Zallevex_Library_Variables_and_Routines.IfCancel = False
         Select Case Zallevex_Library_Variables_and_Routines.Lang
             Case Languages.Arabic
-                Zallevex_Library_Variables_and_Routines.DateStr = " من  " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
+                Zallevex_Library_Variables_and_Routines.DateStr = " من  " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d") & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
             Case Languages.English
-                Zallevex_Library_Variables_and_Routines.DateStr = " from " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
+                Zallevex_Library_Variables_and_Routines.DateStr = " from " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d") & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
         End Select
         If Me.txtfrom.Visible And Me.txtto.Visible Then
             ' In single-date mode only the end is stored. The earlier LastStartx is kept for the

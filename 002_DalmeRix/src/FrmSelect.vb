@@ -201,8 +201,7 @@ Public Class FrmSelect
         Try
             RadList1.SelectAll()
         Catch ex As Exception
-            Dim msg As String = ex.ToString & " :: @" & Me.GetType.Namespace & "." & Me.Name & ".muselectall_Click"
-            LogError(msg)
+            LogError(ex.ToString & " :: @" & Me.GetType.Namespace & "." & Me.Name & ".muselectall_Click")
         End Try
     End Sub
 
@@ -215,8 +214,7 @@ Public Class FrmSelect
                 item.Selected = False
             Next
         Catch ex As Exception
-            Dim msg As String = ex.ToString & " :: @" & Me.GetType.Namespace & "." & Me.Name & ".mnuunselectall_Click"
-            LogError(msg)
+            LogError(ex.ToString & " :: @" & Me.GetType.Namespace & "." & Me.Name & ".mnuunselectall_Click")
         Finally
             RadList1.EndUpdate()
         End Try

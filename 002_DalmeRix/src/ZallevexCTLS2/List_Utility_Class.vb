@@ -683,10 +683,7 @@ Public Class CheckedListX2
     ''' </summary>
     Public Function GetCodex(ByVal ListCode As Integer) As Integer
         Try
-            Dim x As Integer = 0
-
-            x = CType(Items(ListCode), ListItem).MyValue
-            Return x
+            Return CType(Items(ListCode), ListItem).MyValue
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
