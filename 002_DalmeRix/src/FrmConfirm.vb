@@ -9,7 +9,7 @@ Public Class FrmConfirm
 
     ' Begin dragging, store the last
     ' position of the window. 
-    Private Sub AddBase_MouseDown(ByVal sender As Object, _
+    Private Sub FrmConfirm_MouseDown(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Save to current position
@@ -19,7 +19,7 @@ Public Class FrmConfirm
 
     ' If the user moves the mouse, move the 
     ' window according to the mouse movement.
-    Private Sub AddBase_MouseMove(ByVal sender As Object, _
+    Private Sub FrmConfirm_MouseMove(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             ' Check whether we're dragging (Primary button pressed).

@@ -130,13 +130,13 @@ Public Class FrmGetDate
     ''' With no control box and no caption, the title label is the only handle for dragging the
     ''' window.
     ''' </summary>
-    Private Sub AddBase_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseDown
+    Private Sub lbltitle_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             lastPosition = PointToScreen(New Point(e.X, e.Y))
         End If
     End Sub
 
-    Private Sub AddBase_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseMove
+    Private Sub lbltitle_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim New_coordinates As Point, deltaX As Integer, deltaY As Integer

@@ -8,17 +8,17 @@ Public Class FrmGetMultiLineMsg
     ''' Positions are kept in screen coordinates, because client coordinates shift as soon as the
     ''' form itself moves during the drag.
     ''' </summary>
-    Private Sub AddBase_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub FrmGetMultiLineMsg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             lastPosition = PointToScreen(New Point(e.X, e.Y))
         End If
     End Sub
-    Private Sub AddBase_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub FrmGetMultiLineMsg_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim currentPosition As Point = PointToScreen(New Point(e.X, e.Y))
-                Dim newX As Integer = currentPosition.X - lastPosition.X, newY As Integer = currentPosition.Y - lastPosition.Y
-                Me.Location = New Point((Me.Location.X + newX), (Me.Location.Y + newY))
+                Dim deltaX As Integer = currentPosition.X - lastPosition.X, deltaY As Integer = currentPosition.Y - lastPosition.Y
+                Me.Location = New Point((Me.Location.X + deltaX), (Me.Location.Y + deltaY))
                 ' Store the new point so the next move adds only its own delta, not the total
                 ' since the button went down.
                 lastPosition = currentPosition
@@ -37,7 +37,7 @@ Public Class FrmGetMultiLineMsg
         ' dialog.
         Me.AcceptButton = Nothing
     End Sub
-    Private Sub FrmGetMsg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub FrmGetMultiLineMsg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         If Lang = Languages.English Then
             lbltitle.Text = "Please Enter Text Below" : lbltitle.RightToLeft = Windows.Forms.RightToLeft.No
             txt1.RightToLeft = Windows.Forms.RightToLeft.No : txt1.TextAlign = HorizontalAlignment.Left
@@ -55,7 +55,7 @@ Public Class FrmGetMultiLineMsg
         IfCancel = True : Me.Close()
     End Sub
 
-    Private Sub FrmGetMsg_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub FrmGetMultiLineMsg_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         txt1.Focus()
     End Sub
 End Class

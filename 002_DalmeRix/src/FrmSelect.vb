@@ -157,8 +157,8 @@ Public Class FrmSelect
         Dim retList As Generic.List(Of String) = New Generic.List(Of String)
 
         If RadList1.SelectedItems.Count > 0 Then
-            For Each idx As Telerik.WinControls.UI.RadListDataItem In RadList1.SelectedItems
-                retList.Add(idx.Text)
+            For Each item As Telerik.WinControls.UI.RadListDataItem In RadList1.SelectedItems
+                retList.Add(item.Text)
             Next
         End If
         Return retList
@@ -167,10 +167,10 @@ Public Class FrmSelect
         Dim retList As Generic.List(Of Integer) = New Generic.List(Of Integer)
 
         If RadList1.SelectedItems.Count > 0 Then
-            For Each idx As Telerik.WinControls.UI.RadListDataItem In RadList1.SelectedItems
+            For Each item As Telerik.WinControls.UI.RadListDataItem In RadList1.SelectedItems
                 ' Val takes the leading number, so "12abc" gives 12 and a non-numeric value gives
                 ' 0.
-                retList.Add(CInt(Val(idx.Value)))
+                retList.Add(CInt(Val(item.Value)))
             Next
         End If
         Return retList

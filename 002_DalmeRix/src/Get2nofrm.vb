@@ -1,12 +1,12 @@
 Public Class Get2nofrm
     Dim lastPosition As Point
     Dim LastImage As Image
-    Private Sub AddBase_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseDown
+    Private Sub lblmsg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             lastPosition = PointToScreen(New Point(e.X, e.Y))
         End If
     End Sub
-    Private Sub AddBase_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseMove
+    Private Sub lblmsg_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim curPos As Point = PointToScreen(New Point(e.X, e.Y))

@@ -195,7 +195,7 @@ Public Class DecimalX
             End If
         End If
     End Sub
-    Private Sub LongX_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.TextChanged
+    Private Sub DecimalX_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.TextChanged
         If Len(Text) = 0 Then
             ValidateMe(Me, New EventArgs)
             SelectAll()
