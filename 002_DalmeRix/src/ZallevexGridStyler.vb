@@ -38,10 +38,10 @@ Public Class ZallevexGridStyler
         Return Me
     End Function
 
-    Private Sub InitializeComponent(Data1_ As DataGridView, Scode_ As Integer, Optional VersionNumber_ As Integer = 0)
+    Private Sub InitializeComponent(Grid_ As DataGridView, Scode_ As Integer, Optional VersionNumber_ As Integer = 0)
 
         DS = New DataSet()
-        Grd = Data1_
+        Grd = Grid_
         Scode = Scode_
         VersionNumber = VersionNumber_
         TableName = Grd.FindForm.Name & "." & Grd.Name
@@ -141,10 +141,10 @@ Public Class ZallevexGridStyler
         Return Me
     End Function
 
-    Private Sub InitializeComponent(Data1_ As RadGridView, Scode_ As Integer, Optional VersionNumber_ As Integer = 0)
+    Private Sub InitializeComponent(Grid_ As RadGridView, Scode_ As Integer, Optional VersionNumber_ As Integer = 0)
 
         DS = New DataSet()
-        TelerikGrd = Data1_
+        TelerikGrd = Grid_
         Scode = Scode_
         VersionNumber = VersionNumber_
         TableName = TelerikGrd.FindForm.Name & "." & TelerikGrd.Name
