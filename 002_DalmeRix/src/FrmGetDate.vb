@@ -96,7 +96,7 @@ Public Class FrmGetDate
     End Sub
     Private Sub TranslateForm()
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 1
+            Case Languages.English
                 btnallData.Text = "All Data"
                 BtnConfirm.Text = "OK"
                 BtnCancel.Text = "Cancel"
@@ -130,13 +130,13 @@ Public Class FrmGetDate
     ''' With no control box and no caption, the title label is the only handle for dragging the
     ''' window.
     ''' </summary>
-    Private Sub AddBase_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseDown
+    Private Sub lbltitle_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             lastPosition = PointToScreen(New Point(e.X, e.Y))
         End If
     End Sub
 
-    Private Sub AddBase_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseMove
+    Private Sub lbltitle_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbltitle.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim New_coordinates As Point, deltaX As Integer, deltaY As Integer
@@ -189,9 +189,9 @@ Public Class FrmGetDate
 
         ' DateStr is set only for Lang 0 and 1. For other languages the previous label stays.
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 0
+            Case Languages.Arabic
                 Zallevex_Library_Variables_and_Routines.DateStr = " كل البيانات "
-            Case 1
+            Case Languages.English
                 Zallevex_Library_Variables_and_Routines.DateStr = " All Data "
         End Select
 
@@ -209,10 +209,10 @@ Public Class FrmGetDate
 
         Zallevex_Library_Variables_and_Routines.IfCancel = False
         Select Case Zallevex_Library_Variables_and_Routines.Lang
-            Case 0
-                Zallevex_Library_Variables_and_Routines.DateStr = " من  " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
-            Case 1
-                Zallevex_Library_Variables_and_Routines.DateStr = " from " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d").ToString & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
+            Case Languages.Arabic
+                Zallevex_Library_Variables_and_Routines.DateStr = " من  " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d") & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
+            Case Languages.English
+                Zallevex_Library_Variables_and_Routines.DateStr = " from " & Format(Zallevex_Library_Variables_and_Routines.Sdate, "d") & " - " & Format(Zallevex_Library_Variables_and_Routines.Edate, "d")
         End Select
         If Me.txtfrom.Visible And Me.txtto.Visible Then
             ' In single-date mode only the end is stored. The earlier LastStartx is kept for the

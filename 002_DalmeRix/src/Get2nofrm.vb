@@ -1,12 +1,12 @@
 Public Class Get2nofrm
     Dim lastPosition As Point
     Dim LastImage As Image
-    Private Sub AddBase_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseDown
+    Private Sub lblmsg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             lastPosition = PointToScreen(New Point(e.X, e.Y))
         End If
     End Sub
-    Private Sub AddBase_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseMove
+    Private Sub lblmsg_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblmsg.MouseMove
         Try
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 Dim curPos As Point = PointToScreen(New Point(e.X, e.Y))
@@ -30,7 +30,7 @@ Public Class Get2nofrm
         ' Lang 1 switches to English with left-to-right placement; any other value keeps the
         ' designer's right-to-left layout.
         Select Case Lang
-            Case 1
+            Case Languages.English
                 lblmsg.Text = "Please select Range"
                 Label2.Text = "From"
                 Label3.Text = "To"
@@ -45,7 +45,7 @@ Public Class Get2nofrm
                 txtto.Left = 180
                 BtnSave.Left = 57
                 BtnCancel.Left = 161
-            Case 0
+            Case Languages.Arabic
                 lblmsg.Text = "رجاء إختيار المدى المطلوب"
         End Select
     End Sub

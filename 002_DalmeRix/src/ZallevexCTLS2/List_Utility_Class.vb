@@ -214,9 +214,9 @@ Public Class ListX2
                             ' Only Lang values 0 and 1 open the window, with a title in Arabic or
                             ' English; any other value does nothing.
                             Select Case Lang
-                                Case 0
+                                Case Languages.Arabic
                                     ActivateAdvancedSearch("بحث متقدم")
-                                Case 1
+                                Case Languages.English
                                     ActivateAdvancedSearch("Advanced Search")
                             End Select
 
@@ -683,10 +683,7 @@ Public Class CheckedListX2
     ''' </summary>
     Public Function GetCodex(ByVal ListCode As Integer) As Integer
         Try
-            Dim x As Integer = 0
-
-            x = CType(Items(ListCode), ListItem).MyValue
-            Return x
+            Return CType(Items(ListCode), ListItem).MyValue
         Catch ex As Exception
             LogError(ex.ToString)
         End Try
