@@ -36,12 +36,12 @@ Public Class FingerPrintMachineSharedData
     ''' Runs before the other steps; a non-numeric port or password makes CInt throw, which is
     ''' logged and reported as a failed connection.
     ''' </summary>
-    Public Function ConnectStatus(IpAddress_ As String, Port_ As String, CommPassword_ As String, CommPasswordExists As EnumCommPasswords, AllowReceiveExceptionsInString As Boolean) As BooleanCustomResult
+    Public Function ConnectStatus(IpAddress_ As String, Port_ As String, CommPassword_ As String, CommPasswordMode As EnumCommPasswords, AllowReceiveExceptionsInString As Boolean) As BooleanCustomResult
         Try
 
             Dim idwErrorCode As Integer
             ' Password (0) means a password is sent; NoPassword skips it.
-            If CommPasswordExists = EnumCommPasswords.Password Then
+            If CommPasswordMode = EnumCommPasswords.Password Then
                 xCZKEM.SetCommPassword(CInt(CommPassword_))
             End If
             isConnected = xCZKEM.Connect_Net(IpAddress_, CInt(Port_))

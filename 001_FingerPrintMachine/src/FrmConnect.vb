@@ -17,9 +17,9 @@ Public Class FrmConnect
     Dim FingerPrintSharedData As New FingerPrintMachineSharedData
     Dim ConnectionStatus As BooleanCustomResult = Nothing
     Dim FileName_Argument As String = ""
-    Dim TblXName As String = "IPAddresses"
+    Dim IPTableName As String = "IPAddresses"
     Dim IPPath As String = Application.StartupPath + "/IPAddresses.xml"
-    Dim NoPasswordSelected As FingerPrintMachineSharedData.EnumCommPasswords = FingerPrintMachineSharedData.EnumCommPasswords.NoPassword
+    Dim CommPasswordMode As FingerPrintMachineSharedData.EnumCommPasswords = FingerPrintMachineSharedData.EnumCommPasswords.NoPassword
     '--------------------------------------------------------------------------------------------------------------------------------------
 
     Sub New()
@@ -46,7 +46,7 @@ Public Class FrmConnect
             If System.IO.File.Exists(IPPath) Then
                 Dim ds As New DataSet
                 ds.ReadXml(IPPath)
-                txtIPAddress.LoadData(ds.Tables(TblXName).DefaultView)
+                txtIPAddress.LoadData(ds.Tables(IPTableName).DefaultView)
                 txtIPAddress.Text = My.Settings.IPAddress
             End If
         Catch Ex As Exception
@@ -69,27 +69,27 @@ Public Class FrmConnect
         Try
             Try
                 Call FrmLoading_Wait.ShowForm_Custom()
-                Dim ConnectResult As BooleanCustomResult = FingerPrintSharedData.ConnectStatus(txtIPAddress.Text.Trim, txtPort.Text.Trim, txtCommPassword.Text.Trim, NoPasswordSelected, True)
+                Dim ConnectResult As BooleanCustomResult = FingerPrintSharedData.ConnectStatus(txtIPAddress.Text.Trim, txtPort.Text.Trim, txtCommPassword.Text.Trim, CommPasswordMode, True)
                 If ConnectResult.Result = True Then
                     btnConnect.Text = "Disconnect"
-                    Dim GetAttendanceLog As DatatableCustomResult = FingerPrintSharedData.GetAttendanceLog(ConnectResult, True)
-                    If GetAttendanceLog.ErrorString.Trim.Length > 0 Then
+                    Dim AttendanceLog As DatatableCustomResult = FingerPrintSharedData.GetAttendanceLog(ConnectResult, True)
+                    If AttendanceLog.ErrorString.Trim.Length > 0 Then
                         ' Nothing is shown: the read left the device disabled, so disconnecting
                         ' re-enables it, and the button goes back to Connect.
                         Call FrmLoading_Wait.CloseForm_Custom()
                         FingerPrintSharedData.DisconnectMachine(ConnectResult, True)
                         btnConnect.Text = "Connect"
-                        MsgBox(GetAttendanceLog.ErrorString)
+                        MsgBox(AttendanceLog.ErrorString)
                     Else
                         ConnectionStatus = ConnectResult
-                        Dim FrmGrid_Main As New FrmGrid_Main(GetAttendanceLog.ResultTbl, ConnectionStatus, FileName_Argument)
+                        Dim FrmGrid_Main As New FrmGrid_Main(AttendanceLog.ResultTbl, ConnectionStatus, FileName_Argument)
                         Call FrmLoading_Wait.CloseForm_Custom()
                         Me.Hide()
                         FrmGrid_Main.ShowDialog()
                         Me.Show()
                         btnConnect.Text = "Connect"
                     End If
-                    GetAttendanceLog = Nothing
+                    AttendanceLog = Nothing
                 Else
                     Call FrmLoading_Wait.CloseForm_Custom()
                     MsgBox(ConnectResult.ErrorString + " Please Re-check Your IP-Address And/Or Port Number And/Or Communication Password" & vbCrLf & "Plese Recheck the If You're Connected to The Same Network Of the Machine!", MsgBoxStyle.Critical, "Error")
@@ -122,7 +122,7 @@ Public Class FrmConnect
         If System.IO.File.Exists(IPPath) = True Then
             Dim DataSetIP As New DataSet
             DataSetIP.ReadXml(IPPath)
-            DataTableIP = DataSetIP.Tables(TblXName)
+            DataTableIP = DataSetIP.Tables(IPTableName)
             If DataTableIP.Rows.Count > 0 Then
                 Dim Res = MsgBox("Are you sure you want to clear the whole list of saved IP Addresses?", MsgBoxStyle.YesNo, "")
                 If Res = MsgBoxResult.Yes Then
@@ -150,11 +150,11 @@ Public Class FrmConnect
             lblCommPassword.Enabled = False
             txtCommPassword.Enabled = False
             txtCommPassword.Text = ""
-            NoPasswordSelected = FingerPrintMachineSharedData.EnumCommPasswords.NoPassword
+            CommPasswordMode = FingerPrintMachineSharedData.EnumCommPasswords.NoPassword
         Else
             lblCommPassword.Enabled = True
             txtCommPassword.Enabled = True
-            NoPasswordSelected = FingerPrintMachineSharedData.EnumCommPasswords.Password
+            CommPasswordMode = FingerPrintMachineSharedData.EnumCommPasswords.Password
         End If
     End Sub
 
@@ -173,13 +173,13 @@ Public Class FrmConnect
     Public Sub SaveIPAddressToXML(ByVal FromLnkLbl As Boolean)
         Dim NewAddedSerial As Integer
         Dim DataSetIP As New DataSet
-        Dim DataTableIP As New DataTable(TblXName)
+        Dim DataTableIP As New DataTable(IPTableName)
         Dim CheckIfExists As Boolean = False
         NewAddedSerial = 0
         If txtIPAddress.Text.Trim <> String.Empty Then 'if not empty
             If File.Exists(IPPath) = True Then
                 DataSetIP.ReadXml(IPPath)
-                DataTableIP = DataSetIP.Tables(TblXName)
+                DataTableIP = DataSetIP.Tables(IPTableName)
                 For Each row As DataRow In DataTableIP.Rows
                     If row("Name") = txtIPAddress.Text.Trim Then
                         'Record Exists set flag and Exit do not insert

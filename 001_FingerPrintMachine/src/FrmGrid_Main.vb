@@ -21,7 +21,7 @@ Public Class FrmGrid_Main
     Dim ConStatus As BooleanCustomResult = Nothing
     ''Original DataTable Passed From The Callee Form To Here, 
     '' For Simplicity Filtering Is Handled By Client So We Don'r always need to call the Server/Computer list To get The Data.
-    Dim TblX As DataTable
+    Dim AttendanceTbl As DataTable
     Dim FileName_Argument As String = ""
     Dim Is64Bit As Boolean = False
 
@@ -69,9 +69,9 @@ Public Class FrmGrid_Main
             StartDate_DatePicker.Value = Date.Now.AddMonths(-1)
             EndDate_DatePicker.Value = Date.Now
 
-            ' TblX keeps the table as passed in, not the styled copy. Filter and the clear-log
+            ' AttendanceTbl keeps the table as passed in, not the styled copy. Filter and the clear-log
             ' backup both read it.
-            TblX = tbl
+            AttendanceTbl = tbl
             If Not tbl Is Nothing Then
                 Dim NewTBL As DataTable = MSharedData.StyleAttendanceTblForGrid(tbl)
                 Styling_AndLinkingGridToDataSource(NewTBL)
@@ -97,8 +97,8 @@ Public Class FrmGrid_Main
                 Dim DSX As New DataSet
 
                 ' A DataTable can belong to only one DataSet, so a copy is added. Renaming it on
-                ' the next line then leaves TblX's name unchanged.
-                DSX.Tables.Add(TblX.Copy)
+                ' the next line then leaves AttendanceTbl's name unchanged.
+                DSX.Tables.Add(AttendanceTbl.Copy)
                 'Define Table Name From The Current System Date We Will Be Able To Distinguish Different Copies Of the Machine LOGX
                 DSX.Tables(0).TableName = CStr(Date.Now)
                 Dim FileName = DSX.Tables(0).TableName.Replace("/", "-")
@@ -140,9 +140,9 @@ Public Class FrmGrid_Main
             Dim StartDate As Integer = getdatex(StartDate_DatePicker.Value)
             Dim EndDate As Integer = getdatex(EndDate_DatePicker.Value)
 
-            ' The filter always runs on the full TblX, not on the grid's current rows, so filters
+            ' The filter always runs on the full AttendanceTbl, not on the grid's current rows, so filters
             ' do not stack. Both bounds are inclusive.
-            Dim View As New DataView(TblX, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
+            Dim View As New DataView(AttendanceTbl, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
             Dim TblFilter As DataTable = View.ToTable
             grdAttendsLog.DataSource = TblFilter
             grdAttendsLog.Refresh()
@@ -155,21 +155,21 @@ Public Class FrmGrid_Main
     End Sub 'Search Button
 
     Private Sub BtnSaveSheet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSaveSheet.Click
-        Dim Save_DialoG As New SaveFileDialog
+        Dim SaveDialog As New SaveFileDialog
         ''Create A New DataSet To Add The Back Up Table
         Dim Backup_DataSet As New DataSet
 
         ' Sets the current file name filter string, which determines
         ' the choices that appear in the "Files of Type" box in the
         ' dialog box.
-        Save_DialoG.Filter = "XML Files(*.xml)|*.xml"
+        SaveDialog.Filter = "XML Files(*.xml)|*.xml"
 
         ' Sets the default file extension to be ".xml".
-        Save_DialoG.DefaultExt = "xml"
+        SaveDialog.DefaultExt = "xml"
 
         ' The dialog is never shown; only its FileName is used. The file always goes to the
         ' startup folder and replaces an earlier save with the same name.
-        Save_DialoG.FileName = FileName_Argument & ".xml"
+        SaveDialog.FileName = FileName_Argument & ".xml"
 
         Try
             ''Original table
@@ -178,7 +178,7 @@ Public Class FrmGrid_Main
             Backup_DataSet.Tables.Add(Old_Table.Copy())
             ''Set Table Name For Displaying It Correctly In The GridView Later
             Backup_DataSet.Tables(0).TableName = "TblX"
-            Dim sfn As String = Save_DialoG.FileName
+            Dim sfn As String = SaveDialog.FileName
             Backup_DataSet.WriteXml(Application.StartupPath & "\" & sfn)
             If IO.File.Exists(Application.StartupPath & "\" & sfn) Then
                 MsgBox("Attendance Log Saved Successfully!")
@@ -239,15 +239,15 @@ Public Class FrmGrid_Main
 
             End With 'Columns
             'Add Sorting
-            Dim SortDescriptX As New Telerik.WinControls.Data.SortDescriptor
-            SortDescriptX.PropertyName = "WorkerCode_"
-            SortDescriptX.Direction = System.ComponentModel.ListSortDirection.Ascending
-            Dim SortDescriptY As New Telerik.WinControls.Data.SortDescriptor
-            SortDescriptY.PropertyName = "Date_"
-            SortDescriptY.Direction = System.ComponentModel.ListSortDirection.Ascending
+            Dim SortByWorker As New Telerik.WinControls.Data.SortDescriptor
+            SortByWorker.PropertyName = "WorkerCode_"
+            SortByWorker.Direction = System.ComponentModel.ListSortDirection.Ascending
+            Dim SortByDate As New Telerik.WinControls.Data.SortDescriptor
+            SortByDate.PropertyName = "Date_"
+            SortByDate.Direction = System.ComponentModel.ListSortDirection.Ascending
             ' Rows sort by WorkerCode_ first, then by Date_. The descriptors are added before
             ' DataSource is set.
-            .MasterTemplate.SortDescriptors.AddRange(SortDescriptX, SortDescriptY)
+            .MasterTemplate.SortDescriptors.AddRange(SortByWorker, SortByDate)
             .DataSource = Tbl
         End With 'grdAttendsLog
     End Sub
