@@ -73,8 +73,7 @@ Public Class FrmGrid_Main
             ' backup both read it.
             AttendanceTbl = tbl
             If Not tbl Is Nothing Then
-                Dim NewTBL As DataTable = MSharedData.StyleAttendanceTblForGrid(tbl)
-                Styling_AndLinkingGridToDataSource(NewTBL)
+                Styling_AndLinkingGridToDataSource(MSharedData.StyleAttendanceTblForGrid(tbl))
                 ' ConStatus is set only when a table is passed. Otherwise ClearLog and
                 ' DisconnectMachine receive Nothing.
                 ConStatus = ConnectionStatus
@@ -143,8 +142,7 @@ Public Class FrmGrid_Main
             ' The filter always runs on the full AttendanceTbl, not on the grid's current rows, so filters
             ' do not stack. Both bounds are inclusive.
             Dim View As New DataView(AttendanceTbl, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
-            Dim TblFilter As DataTable = View.ToTable
-            grdAttendsLog.DataSource = TblFilter
+            grdAttendsLog.DataSource = View.ToTable
             grdAttendsLog.Refresh()
         Catch ex As Exception
             LogError(ex.ToString & ": :@FrmGrid.btnFilter_Click")
