@@ -68,9 +68,9 @@ Public Class DatabaseUtilities
     End Function
 
     Public Function GetAttendanceLog() As DataTable
-        Dim Used As DataTable
-        Used = GetAttendanceFromUnisDB()
-        With Used.Columns
+        Dim AttendanceTbl As DataTable
+        AttendanceTbl = GetAttendanceFromUnisDB()
+        With AttendanceTbl.Columns
             .Add("Count_", GetType(Integer))
             .Add("WorkerCode_", GetType(Integer))
             .Add("DateX", GetType(Integer))
@@ -85,7 +85,7 @@ Public Class DatabaseUtilities
         Dim [cDate] As Date = New Date()
         Dim cTime As Date = New Date()
         Dim Count As Integer = 0
-        For Each Row As DataRow In Used.Rows
+        For Each Row As DataRow In AttendanceTbl.Rows
             ' This is a zero-based position in read order, not an identifier from the clock.
             Row.Item("Count_") = Count
             Row.Item("WorkerCode_") = Row.Item("L_UID")
@@ -127,10 +127,10 @@ Public Class DatabaseUtilities
 
             Count += 1
         Next
-        ReadKeys = Used.DefaultView.ToTable(False, "C_Date", "C_Time", "L_TID", "L_UID", "L_Mode")
+        ReadKeys = AttendanceTbl.DefaultView.ToTable(False, "C_Date", "C_Time", "L_TID", "L_UID", "L_Mode")
         ' These source columns are dropped only after the loop, because every row reads them
         ' above.
-        With Used.Columns
+        With AttendanceTbl.Columns
             .Remove("L_UID")
             .Remove("C_Date")
             .Remove("C_Time")
@@ -138,8 +138,8 @@ Public Class DatabaseUtilities
             .Remove("L_Mode")
         End With
         ' Callers see every row as Unchanged, not Added or Modified.
-        Used.AcceptChanges()
-        Return Used
+        AttendanceTbl.AcceptChanges()
+        Return AttendanceTbl
     End Function
 
 #End Region
@@ -149,9 +149,9 @@ Public Class DatabaseUtilities
     ''' stay. Call it only after the log from GetAttendanceLog has been stored.
     ''' </summary>
     Public Function ClearTable() As Boolean
-        Dim sqlConnection1 As New SqlClient.SqlConnection(ConnectionString)
-        sqlConnection1.Open()
-        Dim sqlComm As New SqlClient.SqlCommand("DELETE FROM tEnter WHERE C_Date = @C_Date AND C_Time = @C_Time AND L_TID = @L_TID AND L_UID = @L_UID AND L_Mode = @L_Mode", sqlConnection1)
+        Dim Connection As New SqlClient.SqlConnection(ConnectionString)
+        Connection.Open()
+        Dim sqlComm As New SqlClient.SqlCommand("DELETE FROM tEnter WHERE C_Date = @C_Date AND C_Time = @C_Time AND L_TID = @L_TID AND L_UID = @L_UID AND L_Mode = @L_Mode", Connection)
         Try
             For Each Row As DataRow In ReadKeys.Rows
                 sqlComm.Parameters.Clear()
@@ -164,7 +164,7 @@ Public Class DatabaseUtilities
         Catch ex As Exception
             Throw ex
         Finally
-            sqlConnection1.Close()
+            Connection.Close()
         End Try
     End Function
 

@@ -17,7 +17,7 @@ Public Class FrmGrid_Main
     Dim VirdiDB As DatabaseUtilities = Nothing
     ''Attendance Table Read From The UNIS Database, 
     '' For Simplicity Filtering Is Handled By Client So We Don't always need to call the Server To get The Data.
-    Dim TblX As DataTable
+    Dim AttendanceTbl As DataTable
     Dim FileName_Argument As String = ""
 
 #End Region
@@ -55,8 +55,8 @@ Public Class FrmGrid_Main
             EndDate_DatePicker.Value = Date.Now
 
             VirdiDB = New DatabaseUtilities(My.Settings.ServerName, My.Settings.DatabaseName, My.Settings.Login, My.Settings.Password)
-            TblX = VirdiDB.GetAttendanceLog()
-            Styling_AndLinkingGridToDataSource(TblX)
+            AttendanceTbl = VirdiDB.GetAttendanceLog()
+            Styling_AndLinkingGridToDataSource(AttendanceTbl)
         Catch ex As Exception
             LogError(ex.ToString & ": :@FrmGrid_Main.New(Database)")
             MsgBox("Cannot Read Attendance Log From Database, Please Re-check The Server Name, Database Name, Login And Password Settings", MsgBoxStyle.Critical, "Error")
@@ -74,7 +74,7 @@ Public Class FrmGrid_Main
             If MsgBox("Clearing Log Will Clear All The Data Inside The Attendance Log." & vbNewLine & "Do You Want To Continue?", MsgBoxStyle.YesNo, "Attenntion") = MsgBoxResult.Yes Then
                 Dim DSX As New DataSet
 
-                DSX.Tables.Add(TblX.Copy)
+                DSX.Tables.Add(AttendanceTbl.Copy)
                 'Define Table Name From The Current System Date We Will Be Able To Distinguish Different Copies Of the Machine LOGX
                 DSX.Tables(0).TableName = CStr(Date.Now)
                 Dim FileName = DSX.Tables(0).TableName.Replace("/", "-")
@@ -109,9 +109,9 @@ Public Class FrmGrid_Main
             Dim StartDate As Integer = getdatex(StartDate_DatePicker.Value)
             Dim EndDate As Integer = getdatex(EndDate_DatePicker.Value)
 
-            ' The filter always runs on the full TblX, not on the grid's current rows, so filters
+            ' The filter always runs on the full AttendanceTbl, not on the grid's current rows, so filters
             ' do not stack. Both bounds are inclusive.
-            Dim View As New DataView(TblX, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
+            Dim View As New DataView(AttendanceTbl, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
             Dim TblFilter As DataTable = View.ToTable
             grdAttendsLog.DataSource = TblFilter
             grdAttendsLog.Refresh()
@@ -193,15 +193,15 @@ Public Class FrmGrid_Main
 
             End With 'Columns
             'Add Sorting
-            Dim SortDescriptX As New Telerik.WinControls.Data.SortDescriptor
-            SortDescriptX.PropertyName = "WorkerCode_"
-            SortDescriptX.Direction = System.ComponentModel.ListSortDirection.Ascending
-            Dim SortDescriptY As New Telerik.WinControls.Data.SortDescriptor
-            SortDescriptY.PropertyName = "DateX"
-            SortDescriptY.Direction = System.ComponentModel.ListSortDirection.Ascending
+            Dim SortByWorker As New Telerik.WinControls.Data.SortDescriptor
+            SortByWorker.PropertyName = "WorkerCode_"
+            SortByWorker.Direction = System.ComponentModel.ListSortDirection.Ascending
+            Dim SortByDate As New Telerik.WinControls.Data.SortDescriptor
+            SortByDate.PropertyName = "DateX"
+            SortByDate.Direction = System.ComponentModel.ListSortDirection.Ascending
             ' Rows sort by WorkerCode_ first, then by DateX. The descriptors are added before
             ' DataSource is set.
-            .MasterTemplate.SortDescriptors.AddRange(SortDescriptX, SortDescriptY)
+            .MasterTemplate.SortDescriptors.AddRange(SortByWorker, SortByDate)
             .DataSource = Tbl
         End With 'grdAttendsLog
     End Sub

@@ -57,8 +57,8 @@ Public Class TEnter
             ' follows it as the last column.
             If RowNumberEnable Then
                 .Append("Row_number() over ( order by ")
-                Dim Add As Boolean
-                Add = True
+                Dim OrderAdded As Boolean
+                OrderAdded = True
 
                 If Not IsNothing(SortColumns) Then
                     If SortColumns.Count > 0 Then
@@ -67,14 +67,14 @@ Public Class TEnter
                         ' SortColumns has entries.
                         .Append(GetSortQuery(SortColumns, RandomResults).Substring(" order by ".Length))
                     Else
-                        Add = False
+                        OrderAdded = False
                     End If
                 Else
-                    Add = False
+                    OrderAdded = False
                 End If
                 ' With no sort columns, numbering orders by serial when EnumColumns has a member
                 ' of that name, otherwise by the first selected column.
-                If Add Then
+                If OrderAdded Then
                 Else
                     Dim ColNames() As String
                     ColNames = System.Enum.GetNames(GetType(EnumColumns))
@@ -82,11 +82,11 @@ Public Class TEnter
                     For i As Integer = 0 To ColNames.Length - 1
                         If ColNames(i).ToLower = "serial" Then
                             .Append("serial")
-                            Add = True
+                            OrderAdded = True
                             Exit For
                         End If
                     Next
-                    If Not Add Then
+                    If Not OrderAdded Then
                         .Append(GetColumnName(Cols(0)))
                     End If
                 End If
