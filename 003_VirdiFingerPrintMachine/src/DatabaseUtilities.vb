@@ -58,9 +58,7 @@ Public Class DatabaseUtilities
         End With
 
         Try
-            Dim Retval As DataTable
-            Retval = VirdiObj.GetDataTable(ColumnList, Nothing, Nothing, 0, Nothing, False, Nothing, Nothing).Tables(0)
-            Return Retval
+            Return VirdiObj.GetDataTable(ColumnList, Nothing, Nothing, 0, Nothing, False, Nothing, Nothing).Tables(0)
         Catch ex As Exception
             Throw ex
         End Try

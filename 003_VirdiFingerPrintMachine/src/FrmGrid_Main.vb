@@ -112,8 +112,7 @@ Public Class FrmGrid_Main
             ' The filter always runs on the full AttendanceTbl, not on the grid's current rows, so filters
             ' do not stack. Both bounds are inclusive.
             Dim View As New DataView(AttendanceTbl, "DateX >= " & StartDate & " AND DateX <= " & EndDate & "", "WorkerCode_ ASC", DataViewRowState.CurrentRows)
-            Dim TblFilter As DataTable = View.ToTable
-            grdAttendsLog.DataSource = TblFilter
+            grdAttendsLog.DataSource = View.ToTable
             grdAttendsLog.Refresh()
         Catch ex As Exception
             LogError(ex.ToString & ": :@FrmGrid_Main.btnFilter_Click")

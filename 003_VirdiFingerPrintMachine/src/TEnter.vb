@@ -531,7 +531,7 @@ Public Class TEnter
                                 If ok Then
                                     ' Produces "@Col_From And @Col_To" after the operation text,
                                     ' such as "@C_Date_From And @C_Date_To".
-                                    With (CType(CType(f.KeyValue, RangeInfo), RangeInfo))
+                                    With CType(f.KeyValue, RangeInfo)
                                         s = GetSqlParameterName(PNames, GetColumnName(f.ColName) & "_From")
                                         PList.Add(New SqlParameter("@" & s, .FromValue))
                                         sb.Append("@").Append(s).Append(" And ")
