@@ -597,7 +597,7 @@ Public Class TEnter
                 If i <> 0 Then
                     If InDoubleQ Then
                         ' A lone quote token is not joined with near to its neighbour.
-                        If Not (SearchKeyWords(i - 1) = Chr(34) Or SearchKeyWords(i) = Chr(34)) Then
+                        If Not (SearchKeyWords(i - 1) = ControlChars.Quote Or SearchKeyWords(i) = ControlChars.Quote) Then
                             .Append(" near ")
                         End If
                     Else
@@ -612,7 +612,7 @@ Public Class TEnter
                 End If
                 ' A token flips the phrase state only when it holds an odd number of quotes, so
                 ' a quoted single word such as "red" opens and closes its phrase.
-                If (SearchKeyWords(i).Length - SearchKeyWords(i).Replace(Chr(34), "").Length) Mod 2 = 1 Then
+                If (SearchKeyWords(i).Length - SearchKeyWords(i).Replace(ControlChars.Quote, "").Length) Mod 2 = 1 Then
                     If InDoubleQ Then
                         InDoubleQ = False
                     Else
