@@ -57,8 +57,8 @@ Public Class TEnter
             ' follows it as the last column.
             If RowNumberEnable Then
                 .Append("Row_number() over ( order by ")
-                Dim Add As Boolean
-                Add = True
+                Dim OrderAdded As Boolean
+                OrderAdded = True
 
                 If Not IsNothing(SortColumns) Then
                     If SortColumns.Count > 0 Then
@@ -67,14 +67,14 @@ Public Class TEnter
                         ' SortColumns has entries.
                         .Append(GetSortQuery(SortColumns, RandomResults).Substring(" order by ".Length))
                     Else
-                        Add = False
+                        OrderAdded = False
                     End If
                 Else
-                    Add = False
+                    OrderAdded = False
                 End If
                 ' With no sort columns, numbering orders by serial when EnumColumns has a member
                 ' of that name, otherwise by the first selected column.
-                If Add Then
+                If OrderAdded Then
                 Else
                     Dim ColNames() As String
                     ColNames = System.Enum.GetNames(GetType(EnumColumns))
@@ -82,11 +82,11 @@ Public Class TEnter
                     For i As Integer = 0 To ColNames.Length - 1
                         If ColNames(i).ToLower = "serial" Then
                             .Append("serial")
-                            Add = True
+                            OrderAdded = True
                             Exit For
                         End If
                     Next
-                    If Not Add Then
+                    If Not OrderAdded Then
                         .Append(GetColumnName(Cols(0)))
                     End If
                 End If
@@ -531,7 +531,7 @@ Public Class TEnter
                                 If ok Then
                                     ' Produces "@Col_From And @Col_To" after the operation text,
                                     ' such as "@C_Date_From And @C_Date_To".
-                                    With (CType(CType(f.KeyValue, RangeInfo), RangeInfo))
+                                    With CType(f.KeyValue, RangeInfo)
                                         s = GetSqlParameterName(PNames, GetColumnName(f.ColName) & "_From")
                                         PList.Add(New SqlParameter("@" & s, .FromValue))
                                         sb.Append("@").Append(s).Append(" And ")
@@ -597,7 +597,7 @@ Public Class TEnter
                 If i <> 0 Then
                     If InDoubleQ Then
                         ' A lone quote token is not joined with near to its neighbour.
-                        If Not (SearchKeyWords(i - 1) = Chr(34) Or SearchKeyWords(i) = Chr(34)) Then
+                        If Not (SearchKeyWords(i - 1) = ControlChars.Quote Or SearchKeyWords(i) = ControlChars.Quote) Then
                             .Append(" near ")
                         End If
                     Else
@@ -612,7 +612,7 @@ Public Class TEnter
                 End If
                 ' A token flips the phrase state only when it holds an odd number of quotes, so
                 ' a quoted single word such as "red" opens and closes its phrase.
-                If (SearchKeyWords(i).Length - SearchKeyWords(i).Replace(Chr(34), "").Length) Mod 2 = 1 Then
+                If (SearchKeyWords(i).Length - SearchKeyWords(i).Replace(ControlChars.Quote, "").Length) Mod 2 = 1 Then
                     If InDoubleQ Then
                         InDoubleQ = False
                     Else
