@@ -1,5 +1,5 @@
 -- Stand-in for the Virdi UNIS database's attendance table (not served here): the columns
--- 003_VirdiFingerPrintMachine/src/TEnter.vb names. C_Date is yyyyMMdd and C_Time Hmmss, as text.
+-- VirdiFingerPrintMachine/src/TEnter.vb names. C_Date is yyyyMMdd and C_Time Hmmss, as text.
 CREATE TABLE [dbo].[tEnter] (
     [C_Date] [varchar](8) NOT NULL,
     [C_Time] [varchar](6) NOT NULL,
